@@ -1,0 +1,119 @@
+Imports OpenCvSharp
+
+Partial Public NotInheritable Class ImageViewerForm
+    Inherits System.Windows.Forms.Form
+
+#Region "变量初始化"
+#End Region
+
+    Private Sub UpdateFrame(ByVal a As Boolean)
+        ' Re-enters this same method on the UI thread with the same argument. Exit Sub keeps the
+        ' worker thread from touching the labels and the image.
+        If Me.InvokeRequired Then       '---为了保证控件交叉访问，调用invoke进行跨线程访问
+            Dim handler As New StateChangedHandler(AddressOf UpdateFrame)
+            Dim args() As Object = New Object(BinaryResourceReader.ReadInt32(200) - 1) {}
+            args(BinaryResourceReader.ReadInt32(204)) = a
+            Me.Invoke(handler, args)
+            Exit Sub
+        End If
+
+        _lastCaptureTime = Date.Now
+
+        If serialPort1.IsOpen Then
+            ' The first byte is taken as the frame length. The frame is read only when it equals
+            ' _alarmCounter; otherwise the input buffer is dropped so the next call starts clean.
+            _frameLength = CUShort(serialPort1.ReadByte)
+            If _frameLength = _alarmCounter Then
+                _frameBuffer = New Byte(_frameLength - BinaryResourceReader.ReadInt32(208) + BinaryResourceReader.ReadInt32(212) - 1) {}
+                Dim readCount As Integer = serialPort1.Read(_frameBuffer, BinaryResourceReader.ReadInt32(216), _frameLength)      '----读取一帧
+
+                ' The header and trailer bytes are checked at positions counted from
+                ' _alarmCounter, which equals _frameLength here. The last check compares against
+                ' _command, so a reply to a different request is rejected.
+                If _frameBuffer(BinaryResourceReader.ReadInt32(220)) = BinaryResourceReader.ReadInt32(224) And _frameBuffer(BinaryResourceReader.ReadInt32(228)) = BinaryResourceReader.ReadInt32(232) And _frameBuffer(_alarmCounter - BinaryResourceReader.ReadInt32(236)) = BinaryResourceReader.ReadInt32(240) _
+                And _frameBuffer(_alarmCounter - BinaryResourceReader.ReadInt32(244)) = BinaryResourceReader.ReadInt32(248) And _frameBuffer(_alarmCounter - BinaryResourceReader.ReadInt32(252)) = _command Then            '----帧头检测
+
+                    Dim row As UShort
+                    Dim highPart As Short, lowPart As Short
+                    Dim lastRow As UShort = CUShort(_frameIndex)
+
+                    ' Each value is built from two bytes, the high one shifted and then added.
+                    ' _pointsX needs at least _frameIndex + 1 elements.
+                    For row = CUShort(BinaryResourceReader.ReadInt32(256)) To lastRow Step CUShort(BinaryResourceReader.ReadInt32(280))
+                        highPart = _frameBuffer(BinaryResourceReader.ReadInt32(260) * row + BinaryResourceReader.ReadInt32(264))
+                        lowPart = _frameBuffer(BinaryResourceReader.ReadInt32(268) * row + BinaryResourceReader.ReadInt32(272))
+                        highPart = highPart << BinaryResourceReader.ReadInt32(276)
+                        _pointsX(row) = highPart + lowPart
+                    Next
+                    ' The sort works on the copy, so _pointsX keeps its row order for drawing.
+                    Array.Copy(_pointsX, _pointsY, _frameIndex + BinaryResourceReader.ReadInt32(284))                    '----------拷贝给修复矩阵准备用
+                    Array.Sort(_pointsY)                                                       '----------排序用于去除噪声
+                    highPart = CShort(BinaryResourceReader.ReadInt32(288))
+                    lowPart = CShort(BinaryResourceReader.ReadInt32(292))
+                    UpdateHistory()
+                    If _hasPendingChange Then
+                        EncodeSamples()
+                    End If
+                    If _isComConnected Then
+                        SmoothSamples()
+                    End If
+                    ' _frameWidth holds the frame maximum and _frameHeight the minimum. Both are
+                    ' taken after the history, encode and smoothing steps.
+                    _frameWidth = CSng(Linq.Enumerable.Max(_pointsX) / BinaryResourceReader.ReadDouble(296))
+                    _frameHeight = CSng(Linq.Enumerable.Min(_pointsX) / BinaryResourceReader.ReadDouble(304))
+                    _hasFrame = BinaryResourceReader.ReadInt32(312) <> 0
+                    row = CUShort(BinaryResourceReader.ReadInt32(316))
+                Else
+                    _hasFrame = BinaryResourceReader.ReadInt32(320) <> 0
+                End If
+                If _hasFrame Then
+                    DrawOverlay()
+                    If _autoCalibrate Then
+                        ' _videoWriter must already be open whenever _autoCalibrate is set.
+                        _videoWriter.Write(_frame)
+                    End If
+                    ProcessFrame()
+                    WriteLogEntry2()
+                    lbPixelMax.Text = Format(_frameWidth, StringResourceReader.ReadString(571))
+                    lbPixelMin.Text = Format(_frameHeight, StringResourceReader.ReadString(571))
+                End If
+            Else
+                serialPort1.DiscardInBuffer()
+            End If
+        End If
+        If serialPort1.IsOpen AndAlso _closeMode = BinaryResourceReader.ReadInt32(324) Then
+            _hasFrame = BinaryResourceReader.ReadInt32(328) <> 0
+
+            ' The Return stops a second request from being sent in the same call.
+            If _command = BinaryResourceReader.ReadInt32(332) Then
+                SendPacket(CUShort(BinaryResourceReader.ReadInt32(336)))
+                Return
+            End If
+            If _command = BinaryResourceReader.ReadInt32(340) Then
+                SendPacket(CUShort(BinaryResourceReader.ReadInt32(344)))
+            End If
+        End If
+    End Sub
+
+    Private Sub OnLeftValueChanged(ByVal a As Object, ByVal b As EventArgs)
+        ' The lower limit is widened by the hysteresis. For example, limit 20 and hysteresis 2
+        ' scale 18. CShort throws if the scaled value leaves the Short range.
+        _gainValue = CShort((numericUpDownAlarmLowerlimit.Value - numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(348))))
+    End Sub
+
+    Private Sub OnTopValueChanged(ByVal a As Object, ByVal b As EventArgs)
+        _highThreshold = CShort((numericUpDownAlamUpperlimit.Value + numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(352))))
+    End Sub
+
+    Private Sub OnOffsetsChanged(ByVal a As Object, ByVal b As EventArgs)
+        ' The hysteresis moves both thresholds, so both are recomputed here.
+        _gainValue = CShort((numericUpDownAlarmLowerlimit.Value - numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(356))))
+        _highThreshold = CShort((numericUpDownAlamUpperlimit.Value + numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(360))))
+    End Sub
+
+    Private Sub OnFormLoad2(ByVal a As Object, ByVal b As EventArgs)
+        If Not checkBoxAlarmSoundOff.Enabled Then
+            _alarmState = CByte(BinaryResourceReader.ReadInt32(364))
+        End If
+    End Sub
+End Class

@@ -1,0 +1,192 @@
+Imports OpenCvSharp
+
+Partial Public NotInheritable Class ImageViewerForm
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Each level is written to _areaRecords before the copy loop reads it back, so the two loops
+    ''' must stay in this order. Both are Do...Loop While, so each body runs once even if the start
+    ''' index is already past the end.
+    ''' </summary>
+    Private Sub RefreshPreview()
+
+        Dim index As Integer = BinaryResourceReader.ReadInt32(1612)
+        Do
+            _areaRecords(index).Value.Item0 = DefaultHolder05.Execute(ComputeLevelFraction(index, BinaryResourceReader.ReadSingle(1616), BinaryResourceReader.ReadSingle(1620)))
+            index += BinaryResourceReader.ReadInt32(1624)
+        Loop While index <= BinaryResourceReader.ReadInt32(1628)
+
+        Dim sampleIndex As Integer = BinaryResourceReader.ReadInt32(1632)
+        Do
+            _colorFrame2.Set(Of AreaSample)(sampleIndex, _areaRecords(sampleIndex))
+            sampleIndex += BinaryResourceReader.ReadInt32(1636)
+        Loop While sampleIndex <= BinaryResourceReader.ReadInt32(1640)
+
+        ' The conversion writes _colorFrame, which the colour map, flip and resize below then
+        ' change in place. Reordering them changes what is shown.
+        SelfInstanceHolder068.Execute(InputArrayConverter.Execute(_colorFrame2), DefaultHolder46.Execute(_colorFrame), CType(BinaryResourceReader.ReadInt32(1644), ColorConversionCodes), BinaryResourceReader.ReadInt32(1648))
+        ' _filterIndex is cast straight to ColormapTypes, so it must stay within the range the Up
+        ' and Down handlers enforce.
+        ColorMapApplier.Execute(InputArrayConverter.Execute(_colorFrame), DefaultHolder46.Execute(_colorFrame), CType(_filterIndex, ColormapTypes))
+        DefaultHolder51.Execute(InputArrayConverter.Execute(_colorFrame), DefaultHolder46.Execute(_colorFrame), CType(BinaryResourceReader.ReadInt32(1652), FlipMode))
+        Dim source As InputArray = InputArrayConverter.Execute(_colorFrame)
+        Dim destination As OutputArray = DefaultHolder46.Execute(_colorFrame)
+        Dim targetSize As New OpenCvSharp.Size
+        SizeInitializer.Initialize(targetSize)
+        DefaultHolder08.Execute(source, destination, targetSize, BinaryResourceReader.ReadDouble(1656), BinaryResourceReader.ReadDouble(1664), CType(BinaryResourceReader.ReadInt32(1672), InterpolationFlags))
+
+        SelfInstanceHolder064.Invoke(ViewerWindowLocator.Invoke(Me), _colorFrame)
+    End Sub
+    Private Sub OnFilterUpClick(sender As Object, e As EventArgs)
+        ' _filterIndex is a Byte, and VB arithmetic is overflow-checked. The bound test keeps the
+        ' decrement from going below zero and throwing.
+        If (_filterIndex > BinaryResourceReader.ReadInt32(1676)) Then
+            _filterIndex -= BinaryResourceReader.ReadInt32(1680)
+        End If
+
+        ' The label is updated before the preview is redrawn, so it names the scheme the new image
+        ' uses.
+        SharedHolder86.Invoke(SelfInstanceHolder062.Invoke(Me), SelfInstanceHolder103.Execute(_filterIndex))
+
+        RefreshPreview()
+
+    End Sub
+    Private Sub OnFilterDownClick(sender As Object, e As EventArgs)
+        ' The upper bound keeps the increment within the colour schemes the cast in RefreshPreview
+        ' accepts.
+        If (_filterIndex < BinaryResourceReader.ReadInt32(1684)) Then
+            _filterIndex += BinaryResourceReader.ReadInt32(1688)
+        End If
+
+        SharedHolder86.Invoke(SelfInstanceHolder062.Invoke(Me), SelfInstanceHolder103.Execute(_filterIndex))
+
+        RefreshPreview()
+
+    End Sub
+    Private Sub InitializeGrid(sender As Object, e As EventArgs)
+        ' If neither mode is checked, _command and _alarmCounter keep their previous values.
+        If (SelfInstanceHolder067.Invoke(InstanceHolder17.Invoke(Me))) Then
+            _command = BinaryResourceReader.ReadInt32(1692)
+            _alarmCounter = BinaryResourceReader.ReadInt32(1696)
+
+        ElseIf (SelfInstanceHolder067.Invoke(ModeFourLocator.Invoke(Me))) Then
+
+            _command = BinaryResourceReader.ReadInt32(1700)
+            _alarmCounter = BinaryResourceReader.ReadInt32(1704)
+        End If
+        ' This is derived from the square of the grid side. For example, _command = 8 gives 64
+        ' minus the offset.
+        _frameIndex = _command * _command - BinaryResourceReader.ReadInt32(1708)
+
+        SignalFilter._channels = ChannelArrayHolder.Items
+        FilterBank.Channels = ItemListHolder.Items
+        _pointsX = ShortArrayHolder.Samples
+        _pointsY = ShortArrayHolder.Samples
+        _blockRecords = AreaSampleArrayHolder.Items
+
+        ' The filters are sized from _command. This must come after the mode branch above.
+        SignalFilter.Initialize(CUInt(_command))
+        FilterBank.Initialize(CUInt(_command))
+
+        ' _scale divides every coordinate in UpdateSelection. InitializeGrid must run first, and a
+        ' zero result would make those divisions throw.
+        _scale = ScaleConverter.Execute(ComputeScaledValue())
+
+        _pointsX = ShortArrayFactory.Create(_frameIndex + BinaryResourceReader.ReadInt32(1712))
+        _pointsY = ShortArrayFactory.Create(_frameIndex + BinaryResourceReader.ReadInt32(1716))
+        ' VB array bounds are upper indices, so the -1 gives exactly _frameIndex plus the offset
+        ' elements.
+        _blockRecords = New AreaSample(_frameIndex + BinaryResourceReader.ReadInt32(1720) - 1) {}
+
+    End Sub
+    Private Sub OnMouseDownSelect(sender As Object, e As MouseEventArgs)
+        If CInt(MouseButtonReader.Invoke(e)) = BinaryResourceReader.ReadInt32(1724) Then
+
+            If (SelfInstanceHolder067.Invoke(SharedHolder23.Invoke(Me))) Then
+
+                OverlayRenderer.Invoke(Me, OverlayValueProvider.Execute())
+                _drawOverlay = BinaryResourceReader.ReadInt32(1728) <> 0
+                ' The press point is the anchor for the drag, and it is stored in the selection
+                ' arrays below.
+                _anchorPoint = New System.Drawing.Point(InstanceHolder56.Invoke(e), SelfInstanceHolder053.Invoke(e))
+
+                _xCoords(BinaryResourceReader.ReadInt32(1732)) = DefaultHolder30.Execute(_anchorPoint)
+
+                _yCoords(BinaryResourceReader.ReadInt32(1736)) = DefaultHolder45.Execute(_anchorPoint)
+
+            ElseIf (SelfInstanceHolder067.Invoke(FormEnabledProvider.Invoke(Me))) Then
+
+            End If
+        End If
+    End Sub
+    Private Sub UpdateSelection()
+        _xCoords(BinaryResourceReader.ReadInt32(1740)) = BinaryResourceReader.ReadInt32(1744)
+        _widths(BinaryResourceReader.ReadInt32(1748)) = BinaryResourceReader.ReadInt32(1752)
+
+        If (_command = BinaryResourceReader.ReadInt32(1756)) Then
+
+            _yCoords(BinaryResourceReader.ReadInt32(1760)) = BinaryResourceReader.ReadInt32(1764)
+            _heights(BinaryResourceReader.ReadInt32(1768)) = BinaryResourceReader.ReadInt32(1772)
+
+        ElseIf (_command = BinaryResourceReader.ReadInt32(1776)) Then
+
+            _yCoords(BinaryResourceReader.ReadInt32(1780)) = BinaryResourceReader.ReadInt32(1784)
+            _heights(BinaryResourceReader.ReadInt32(1788)) = BinaryResourceReader.ReadInt32(1792)
+
+        End If
+        _selection.X = _xCoords(BinaryResourceReader.ReadInt32(1796))
+        _selection.Y = _yCoords(BinaryResourceReader.ReadInt32(1800))
+        ' _widths and _heights hold the far edge, not a size. The width and height here are edge
+        ' minus anchor.
+        _selection.Width = _widths(BinaryResourceReader.ReadInt32(1804)) - _xCoords(BinaryResourceReader.ReadInt32(1808))
+        _selection.Height = _heights(BinaryResourceReader.ReadInt32(1812)) - _yCoords(BinaryResourceReader.ReadInt32(1816))
+
+        If (SelfInstanceHolder067.Invoke(InstanceHolder70.Invoke(Me))) Then
+
+            ' Integer division turns pixels into cells, and the index is row-major. For example,
+            ' with _scale 10, x 35, y 22 and _command 8, the result is 3 + 2 * 8 = 19.
+            _cellResults(BinaryResourceReader.ReadInt32(1820)) = _cellWidths(BinaryResourceReader.ReadInt32(1824)) \ _scale + (_cellHeights(BinaryResourceReader.ReadInt32(1828)) \ _scale) * _command
+
+        ElseIf (SelfInstanceHolder067.Invoke(SelfInstanceHolder095.Invoke(Me))) Then
+
+            ' In this mode the column is counted from the right edge, and the row is unchanged.
+            _cellResults(BinaryResourceReader.ReadInt32(1832)) = _command - BinaryResourceReader.ReadInt32(1836) - _cellWidths(BinaryResourceReader.ReadInt32(1840)) \ _scale + (_cellHeights(BinaryResourceReader.ReadInt32(1844)) \ _scale) * _command
+
+        End If
+        If (SelfInstanceHolder067.Invoke(InstanceHolder70.Invoke(Me))) Then
+
+            Dim targetLabel As Label = LabelLocator.Invoke(Me)
+            Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(1848))
+            parts(BinaryResourceReader.ReadInt32(1852)) = StringResourceReader.ReadString(773)
+            ' Every value is shown in sensor cells (pixels \ _scale), not screen pixels.
+            parts(BinaryResourceReader.ReadInt32(1856)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_xCoords(BinaryResourceReader.ReadInt32(1860)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1864)) = StringResourceReader.ReadString(789)
+            parts(BinaryResourceReader.ReadInt32(1868)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_yCoords(BinaryResourceReader.ReadInt32(1872)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1876)) = StringResourceReader.ReadString(798)
+            parts(BinaryResourceReader.ReadInt32(1880)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_widths(BinaryResourceReader.ReadInt32(1884)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1888)) = StringResourceReader.ReadString(789)
+            parts(BinaryResourceReader.ReadInt32(1892)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_heights(BinaryResourceReader.ReadInt32(1896)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1900)) = StringResourceReader.ReadString(815)
+            SharedHolder86.Invoke(targetLabel, DefaultHolder23.Execute(parts))
+
+        ElseIf (SelfInstanceHolder067.Invoke(SelfInstanceHolder095.Invoke(Me))) Then
+
+            Dim targetLabel As Label = LabelLocator.Invoke(Me)
+            Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(1904))
+            parts(BinaryResourceReader.ReadInt32(1908)) = StringResourceReader.ReadString(773)
+            ' Only the x values are mirrored in this mode; y and height are shown as in the other
+            ' branch.
+            parts(BinaryResourceReader.ReadInt32(1912)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_command - BinaryResourceReader.ReadInt32(1916) - _xCoords(BinaryResourceReader.ReadInt32(1920)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1924)) = StringResourceReader.ReadString(789)
+            parts(BinaryResourceReader.ReadInt32(1928)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_yCoords(BinaryResourceReader.ReadInt32(1932)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1936)) = StringResourceReader.ReadString(798)
+            parts(BinaryResourceReader.ReadInt32(1940)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_command - BinaryResourceReader.ReadInt32(1944) - _widths(BinaryResourceReader.ReadInt32(1948)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1952)) = StringResourceReader.ReadString(789)
+            parts(BinaryResourceReader.ReadInt32(1956)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_heights(BinaryResourceReader.ReadInt32(1960)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1964)) = StringResourceReader.ReadString(815)
+            SharedHolder86.Invoke(targetLabel, DefaultHolder23.Execute(parts))
+
+        End If
+
+    End Sub
+End Class
