@@ -5,8 +5,8 @@ Module FilterBank
     End Structure
     Public Channels() As ChannelBuffer
     Public Length As Integer
-    Dim TapCount As Byte
-    Dim Coefficients() As Double
+    Dim TapCount As Byte = CByte(BinaryResourceReader.ReadInt32(0))
+    Dim Coefficients() As Double = {BinaryResourceReader.ReadDouble(8), BinaryResourceReader.ReadDouble(16), BinaryResourceReader.ReadDouble(24), BinaryResourceReader.ReadDouble(32), BinaryResourceReader.ReadDouble(40)}
     Public Sub Initialize(ByVal a As UInt32)
         Dim b As Integer
         Dim c As Integer

@@ -161,13 +161,15 @@ Partial Public NotInheritable Class ImageViewerForm
             result = BinaryResourceReader.ReadInt32(2648)
         End If
 
-        ' These releases run after the dialog on every path. Any code that still draws from these
-        ' frames must stop before this point.
-        SelfInstanceHolder073.Invoke(_colorFrame2)
-        SelfInstanceHolder073.Invoke(_edgeFrame)
-        SelfInstanceHolder073.Invoke(_currentFrame)
-        SelfInstanceHolder073.Invoke(_colorFrame)
-        SelfInstanceHolder073.Invoke(_frame)
+        ' These releases run after the dialog unless it kept the window open. Any code that still
+        ' draws from these frames must stop before this point.
+        If Not e.Cancel Then
+            SelfInstanceHolder073.Invoke(_colorFrame2)
+            SelfInstanceHolder073.Invoke(_edgeFrame)
+            SelfInstanceHolder073.Invoke(_currentFrame)
+            SelfInstanceHolder073.Invoke(_colorFrame)
+            SelfInstanceHolder073.Invoke(_frame)
+        End If
     End Sub
 
     Private Function ComputeScaledValue() As Object

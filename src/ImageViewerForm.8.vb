@@ -154,7 +154,7 @@ Partial Public NotInheritable Class ImageViewerForm
                 SharedHolder40.Invoke(_components)
             End If
         Finally
-            InstanceHolder51.Run(Me, disposing)
+            MyBase.Dispose(disposing)
         End Try
     End Sub
 

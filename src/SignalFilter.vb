@@ -5,10 +5,10 @@ Friend Module SignalFilter
     ''' writes them.
     ''' </summary>
     Public _channels As FilterChannel()
-    Private _filterOrder As Byte
+    Private _filterOrder As Byte = CByte(BinaryResourceReader.ReadInt32(7092))
     Public SampleCount As Integer
-    Private _numerator As Double()
-    Private _denominator As Double()
+    Private _numerator As Double() = {BinaryResourceReader.ReadDouble(7096), BinaryResourceReader.ReadDouble(7104)}
+    Private _denominator As Double() = {BinaryResourceReader.ReadDouble(7112), BinaryResourceReader.ReadDouble(7120)}
 
     Public Sub Initialize(ByVal channelCount As UInteger)
         Dim i, j As Integer

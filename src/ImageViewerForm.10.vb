@@ -1,0 +1,107 @@
+Imports OpenCvSharp
+
+Partial Public NotInheritable Class ImageViewerForm
+    Inherits Form
+
+    Private NotInheritable Class AreaSampleArrayHolder
+        Friend Shared Items As AreaSample()
+    End Class
+
+    ''' <summary>
+    ''' The 0 to 255 level of a raw reading within the display range low to high.
+    ''' </summary>
+    Private Function ComputeLevelPercent(value As Single, low As Single, high As Single) As Single
+        Return Math.Min(Math.Max((value - low) * 255 / Math.Max(high - low, 1), 0), 255)
+    End Function
+
+    Private Function ComputeLevelFraction(index As Integer, low As Single, high As Single) As Single
+        Return ComputeLevelPercent(index, low, high)
+    End Function
+
+    ''' <summary>
+    ''' Sets the display range: with auto scale, the mean of the last frames' minima and maxima;
+    ''' otherwise the fixed values in raw units.
+    ''' </summary>
+    Private Sub UpdateHistory()
+        If _autoScaleCheckBox.Checked Then
+            _filterCoefficientsA(_historyIndex) = _pointsY(0)
+            _filterCoefficientsB(_historyIndex) = _pointsY(_frameIndex)
+            _historyIndex = CByte((_historyIndex + 1) Mod _filterCoefficientsA.Length)
+            _historyFull = _historyFull OrElse _historyIndex = 0
+            Dim count As Integer = If(_historyFull, _filterCoefficientsA.Length, _historyIndex)
+            _hysteresisValue = _filterCoefficientsA.Take(count).Average()
+            _alarmLowerLimit = _filterCoefficientsB.Take(count).Average()
+        Else
+            _hysteresisValue = _numericUpDownScaleMinFixed.Value * 10
+            _alarmLowerLimit = _numericUpDownScaleMaxFixed.Value * 10
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Raises the alarm when the frame's, or in area mode the area's, reading passes a checked
+    ''' limit, and clears it once the reading is back by twice the hysteresis.
+    ''' </summary>
+    Private Sub ProcessFrame()
+        Dim hottest As Integer = _pointsX.Max()
+        Dim coldest As Integer = _pointsX.Min()
+        If radioButtonArea.Checked Then
+            hottest = _centerTable(0)
+            coldest = _borderTable(0)
+        End If
+        Dim band As Integer = CInt(numericUpDownHysteresis.Value * 20)
+        If _alarmMode = 0 Then
+            If (checkBoxHighArea1.Checked AndAlso hottest > _highThreshold) OrElse (checkBoxLowArea1.Checked AndAlso coldest < _gainValue) Then
+                _alarmMode = 1
+                If Not checkBoxAlarmSoundOff.Checked Then
+                    _alarmState = 1
+                    SelfInstanceHolder057.Invoke(InstanceHolder01.Invoke(ResourceHolder.Resource))
+                End If
+                If checkBoxSaveAlarm.Checked Then
+                    Cv2.ImWrite(IO.Path.Combine(_archiveFolder, "alarm_" & Now.ToString("yyyyMMdd_HHmmss_fff") & ".png"), _frame)
+                End If
+            End If
+        ElseIf Not (checkBoxHighArea1.Checked AndAlso hottest >= _highThreshold - band) AndAlso Not (checkBoxLowArea1.Checked AndAlso coldest <= _gainValue + band) Then
+            _alarmMode = 0
+            _alarmState = 0
+        End If
+    End Sub
+
+    Private Sub HandleFindComClick(sender As Object, e As EventArgs)
+        comboBoxComPort.Items.Clear()
+        comboBoxComPort.Items.AddRange(IO.Ports.SerialPort.GetPortNames())
+        If comboBoxComPort.Items.Count > 0 Then comboBoxComPort.SelectedIndex = 0
+    End Sub
+
+    Private Sub HandleComOpenClick(sender As Object, e As EventArgs)
+        Try
+            serialPort1.PortName = comboBoxComPort.Text
+            serialPort1.Open()
+            _comStatusLabel.BackColor = Color.Lime
+            _comStatusLabel.Text = serialPort1.PortName
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        End Try
+    End Sub
+
+    Private Sub HandleIirCheckedChanged(sender As Object, e As EventArgs)
+        If checkBoxIir.Checked Then
+            SignalFilter.SampleCount = 0
+        End If
+        _isComConnected = checkBoxIir.Checked
+    End Sub
+
+    Private Sub HandleRecCheckedChanged(sender As Object, e As EventArgs)
+        If checkBoxRec.Checked Then
+            _videoWriter = New VideoWriter(IO.Path.Combine(_responseText, "video_" & Now.ToString("yyyyMMdd_HHmmss") & ".avi"), FourCC.MJPG, _minArea, _frame.Size())
+            _autoCalibrate = True
+        ElseIf _autoCalibrate Then
+            _autoCalibrate = False
+            _videoWriter.Dispose()
+            _videoWriter = VideoWriterHolder.Video
+        End If
+    End Sub
+
+    Private Sub HandleCaptureClick(sender As Object, e As EventArgs)
+        Cv2.ImWrite(IO.Path.Combine(_commandText, "capture_" & Now.ToString("yyyyMMdd_HHmmss_fff") & ".png"), _frame)
+    End Sub
+End Class
