@@ -92,7 +92,7 @@ Friend Module Harness
     ''' <summary>
     ''' Sends a reply and lets the form take it as its capture timer would.
     ''' </summary>
-    Friend Sub Feed(form As ImageViewerForm, feed As SerialPort, reply As Byte())
+    Friend Sub Deliver(form As ImageViewerForm, feed As SerialPort, reply As Byte())
         feed.Write(reply, 0, reply.Length)
         Pump(Function() form.serialPort1.BytesToRead >= reply.Length, 2000)
         CallPrivate(form, "HandleCameraEvent", True)
