@@ -47,13 +47,9 @@ Friend Module Harness
     End Function
 
     ''' <summary>
-    ''' Closes the form, giving the close question the answer; stops the frame requests first.
+    ''' Closes the form, giving the close question the answer.
     ''' </summary>
     Friend Sub CloseAnswering(form As ImageViewerForm, answer As DialogResult)
-        If answer <> DialogResult.No Then
-            form.btComStop.PerformClick()
-            Pump(Function() False, 300)
-        End If
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    For Each dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot form).ToList()
