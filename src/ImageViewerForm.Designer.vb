@@ -183,7 +183,7 @@ Partial Public NotInheritable Class ImageViewerForm
         _labelXy = New Label With {.Location = New Point(8, 374), .Size = New Size(348, 16)}
         _autoScaleCheckBox = New CheckBox With {.Text = "Auto scale", .Location = New Point(8, 396), .Size = New Size(98, 20), .Checked = True}
         _numericUpDownScaleMinFixed = New NumericUpDown With {.Location = New Point(110, 394), .Size = New Size(56, 20), .Minimum = -40, .Maximum = 300, .Value = 20}
-        _numericUpDownScaleMaxFixed = New NumericUpDown With {.Location = New Point(172, 394), .Size = New Size(56, 20), .Minimum = -40, .Maximum = 300, .Value = 40}
+        _numericUpDownScaleMaxFixed = New NumericUpDown With {.Location = New Point(172, 394), .Size = New Size(56, 20), .Minimum = -39, .Maximum = 300, .Value = 40}
         _checkBoxSaveTemp = New CheckBox With {.Text = "Save temp", .Location = New Point(250, 396), .Size = New Size(100, 20)}
         _groupBoxThermalImage = New GroupBox With {.Text = "Thermal image", .Location = New Point(216, 8), .Size = New Size(366, 424)}
         _groupBoxThermalImage.Controls.AddRange(New Control() {pictureBoxIpl1, _heatBarPictureBox, radioButtonAlldata, radioButtonArea, checkBoxShowValue, checkBoxGrid, _buttonCapture, _labelXy, _autoScaleCheckBox, _numericUpDownScaleMinFixed, _numericUpDownScaleMaxFixed, _checkBoxSaveTemp})
