@@ -42,12 +42,8 @@ Partial Public NotInheritable Class ImageViewerForm
     ''' limit, and clears it once the reading is back by twice the hysteresis.
     ''' </summary>
     Private Sub ProcessFrame()
-        Dim hottest As Integer = _pointsX.Max()
-        Dim coldest As Integer = _pointsX.Min()
-        If radioButtonArea.Checked Then
-            hottest = _centerTable(0)
-            coldest = _borderTable(0)
-        End If
+        Dim hottest As Integer = If(radioButtonArea.Checked, _centerTable(0), _pointsX.Max())
+        Dim coldest As Integer = If(radioButtonArea.Checked, _borderTable(0), _pointsX.Min())
         Dim band As Integer = CInt(numericUpDownHysteresis.Value * 20)
         If _alarmMode = 0 Then
             If (checkBoxHighArea1.Checked AndAlso hottest > _highThreshold) OrElse (checkBoxLowArea1.Checked AndAlso coldest < _gainValue) Then
@@ -96,7 +92,7 @@ Partial Public NotInheritable Class ImageViewerForm
             _autoCalibrate = True
         ElseIf _autoCalibrate Then
             _autoCalibrate = False
-            _videoWriter.Dispose()
+            SelfInstanceHolder073.Invoke(_videoWriter)
             _videoWriter = VideoWriterHolder.Video
         End If
     End Sub
