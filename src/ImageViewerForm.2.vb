@@ -20,9 +20,10 @@ Partial Public NotInheritable Class ImageViewerForm
         _lastCaptureTime = Date.Now
 
         If serialPort1.IsOpen Then
-            ' The first byte is taken as the frame length. The frame is read only when it equals
-            ' _alarmCounter; otherwise the input buffer is dropped so the next call starts clean.
-            _frameLength = CUShort(serialPort1.ReadByte)
+            ' The first two bytes, high byte first, are taken as the frame length. The frame is read
+            ' only when it equals _alarmCounter; otherwise the input buffer is dropped so the next
+            ' call starts clean.
+            _frameLength = CUShort(serialPort1.ReadByte * 256 + serialPort1.ReadByte)
             If _frameLength = _alarmCounter Then
                 _frameBuffer = New Byte(_frameLength - BinaryResourceReader.ReadInt32(208) + BinaryResourceReader.ReadInt32(212) - 1) {}
                 Dim readCount As Integer = serialPort1.Read(_frameBuffer, BinaryResourceReader.ReadInt32(216), _frameLength)      '----读取一帧

@@ -73,10 +73,11 @@ Friend Module Harness
     End Function
 
     ''' <summary>
-    ''' A reply as the sensor sends it: length, header, two bytes a reading, trailer with the side.
+    ''' A reply as the sensor sends it: two length bytes, header, two bytes a reading, trailer with the side.
     ''' </summary>
     Friend Function Reply(side As Integer, readings As Short()) As Byte()
-        Dim bytes As New List(Of Byte) From {CByte((2 * side * side + 5) And &HFF), &HA5, &H5A}
+        Dim n As Integer = 2 * side * side + 5
+        Dim bytes As New List(Of Byte) From {CByte(n >> 8), CByte(n And &HFF), &HA5, &H5A}
         For Each reading As Short In readings
             bytes.Add(CByte((reading >> 8) And &HFF))
             bytes.Add(CByte(reading And &HFF))

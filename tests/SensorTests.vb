@@ -65,6 +65,12 @@ Public Class SensorTests
                 request(i) = CByte(feed.ReadByte())
             Next
             Assert.Equal(New Byte() {&HA5, &H5A, 1, 0, 16, &HD}, request)
+            Dim hotLast As Short() = Readings(200, 256)
+            hotLast(255) = 400
+            Deliver(form, feed, Reply(16, hotLast))
+            Assert.Equal(hotLast, DirectCast(Field(form, "_pointsX"), Short()))
+            Assert.Equal("40", form.lbPixelMax.Text)
+            Assert.NotEqual(Pixel(form.pictureBoxIpl1, 295, 318), Pixel(form.pictureBoxIpl1, 315, 318))
             form.radioButton8by8.Checked = True
             Assert.Equal(40, Field(form, "_scale"))
             Deliver(form, feed, Reply(8, Readings(270)))

@@ -2,7 +2,7 @@
 ' Opens a pseudo-terminal, links its slave to a path (default /dev/ttyS99)
 ' and answers frame requests on the master with a synthetic heat scene.
 ' Request: A5 5A 01 sideHigh sideLow 0D (side 8 or 16).
-' Answer: length byte (low byte of N), then N bytes:
+' Answer: two length bytes (N, high byte first), then N bytes:
 '   A5 5A, side*side pixels (signed 16-bit big-endian, Celsius x 10), 0D 0A side.
 Imports System
 Imports System.Collections.Generic
@@ -115,12 +115,13 @@ Module Program
 
     Private Sub SendFrame(fd As Integer, side As Integer)
         Dim n As Integer = 2 * side * side + 5
-        Dim frame(n) As Byte
-        frame(0) = CByte(n And &HFF)
-        frame(1) = &HA5
-        frame(2) = &H5A
+        Dim frame(n + 1) As Byte
+        frame(0) = CByte(n >> 8)
+        frame(1) = CByte(n And &HFF)
+        frame(2) = &HA5
+        frame(3) = &H5A
         Dim t As Double = Clock.Elapsed.TotalSeconds
-        Dim p As Integer = 3
+        Dim p As Integer = 4
         For row As Integer = 0 To side - 1
             For col As Integer = 0 To side - 1
                 Dim x As Double = (col + 0.5) / side
