@@ -27,6 +27,10 @@ Partial Public NotInheritable Class ImageViewerForm
             If _frameLength = _alarmCounter Then
                 _frameBuffer = New Byte(_frameLength - BinaryResourceReader.ReadInt32(208) + BinaryResourceReader.ReadInt32(212) - 1) {}
                 Dim readCount As Integer = serialPort1.Read(_frameBuffer, BinaryResourceReader.ReadInt32(216), _frameLength)      '----读取一帧
+                ' A reply can arrive in several pieces: read on until the whole frame is in.
+                Do While readCount < _frameLength
+                    readCount += serialPort1.Read(_frameBuffer, BinaryResourceReader.ReadInt32(216) + readCount, _frameLength - readCount)
+                Loop
 
                 ' The header and trailer bytes are checked at positions counted from
                 ' _alarmCounter, which equals _frameLength here. The last check compares against

@@ -104,7 +104,7 @@ Partial Public NotInheritable Class ImageViewerForm
             _commandText = basePath & StringResourceReader.ReadString(537)
             _deviceName = basePath & StringResourceReader.ReadString(552)
             basePath = StringHolder.Text
-            ' Any failure here skips the remaining folders, and loading still continues.
+            ' Any failure here skips the remaining folders and is shown; loading still continues.
             If Not Directory.Exists(_commandText) Then
                 Directory.CreateDirectory(_commandText)
             End If
@@ -118,17 +118,18 @@ Partial Public NotInheritable Class ImageViewerForm
                 Directory.CreateDirectory(_deviceName)
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
 
         RefreshPreview()
         UpdateSelection()
-        ' The alarm switches on at (lower limit + hysteresis) times the scale, for example (20 +
-        ' 2) * 10 = 220. CShort rounds half to even and throws OverflowException above 32767.
-        ' Nothing here catches that exception.
-        _gainValue = CShort((numericUpDownAlarmLowerlimit.Value + numericUpDownHysteresis.Value) * BinaryResourceReader.ReadInt32(172))
-        ' The off level is (upper limit - hysteresis) times the scale, for example (80 - 2) * 10 =
-        ' 780.
-        _highThreshold = CShort((numericUpDownAlamUpperlimit.Value - numericUpDownHysteresis.Value) * BinaryResourceReader.ReadInt32(176))
+        ' The alarm switches on below (lower limit - hysteresis) times the scale, for example (20 -
+        ' 2) * 10 = 180, as the limit handlers set it. CShort rounds half to even and throws
+        ' OverflowException above 32767. Nothing here catches that exception.
+        _gainValue = CShort((numericUpDownAlarmLowerlimit.Value - numericUpDownHysteresis.Value) * BinaryResourceReader.ReadInt32(172))
+        ' The upper level is (upper limit + hysteresis) times the scale, for example (80 + 2) * 10 =
+        ' 820.
+        _highThreshold = CShort((numericUpDownAlamUpperlimit.Value + numericUpDownHysteresis.Value) * BinaryResourceReader.ReadInt32(176))
         ' A value outside the control's Minimum..Maximum throws ArgumentOutOfRangeException, and
         ' nothing here catches it. The second assignment is the one that stays.
         numericUpDownComPeriod.Value = BinaryResourceReader.ReadInt32(180)

@@ -9,8 +9,10 @@ Public Class AlarmTests
     Public Sub UpperLimitRaisesOnceAndHysteresisClears()
         Dim form As ImageViewerForm = OpenForm(FeedPort)
         Using feed As SerialPort = OpenFeed()
-            form.numericUpDownAlamUpperlimit.Value = 30
             form.checkBoxHighArea1.Checked = True
+            Deliver(form, feed, Reply(8, Readings(400)))
+            Assert.Equal({0, 0}, State(form))
+            form.numericUpDownAlamUpperlimit.Value = 30
             Deliver(form, feed, Reply(8, Readings(300)))
             Assert.Equal({0, 0}, State(form))
             Deliver(form, feed, Reply(8, Readings(320)))
