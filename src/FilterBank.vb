@@ -60,7 +60,7 @@ Module FilterBank
         Next
         c = BinaryResourceReader.ReadInt32(148)
         ' CShort throws OverflowException when the rounded sum falls outside the Short range.
-        Return CShort(DefaultHolder31.RoundToInteger(b))
+        Return CShort(Math.Round(b))
 
     End Function
 

@@ -50,7 +50,7 @@ Partial Public NotInheritable Class ImageViewerForm
                 _alarmMode = 1
                 If Not checkBoxAlarmSoundOff.Checked Then
                     _alarmState = 1
-                    SelfInstanceHolder057.Invoke(InstanceHolder01.Invoke(ResourceHolder.Resource))
+                    Call New Media.SoundPlayer(ResourceHolder.Resource).Play()
                 End If
                 If checkBoxSaveAlarm.Checked Then
                     Cv2.ImWrite(IO.Path.Combine(_archiveFolder, "alarm_" & Now.ToString("yyyyMMdd_HHmmss_fff") & ".png"), _frame)
@@ -92,7 +92,7 @@ Partial Public NotInheritable Class ImageViewerForm
             _autoCalibrate = True
         ElseIf _autoCalibrate Then
             _autoCalibrate = False
-            SelfInstanceHolder073.Invoke(_videoWriter)
+            _videoWriter.Dispose()
             _videoWriter = VideoWriterHolder.Video
         End If
     End Sub

@@ -24,18 +24,18 @@ Partial Public NotInheritable Class ImageViewerForm
 
         ' The conversion writes _colorFrame, which the colour map, flip and resize below then
         ' change in place. Reordering them changes what is shown.
-        SelfInstanceHolder068.Execute(InputArrayConverter.Execute(_colorFrame2), DefaultHolder46.Execute(_colorFrame), CType(BinaryResourceReader.ReadInt32(1644), ColorConversionCodes), BinaryResourceReader.ReadInt32(1648))
+        Cv2.CvtColor(_colorFrame2, _colorFrame, CType(BinaryResourceReader.ReadInt32(1644), ColorConversionCodes), BinaryResourceReader.ReadInt32(1648))
         ' _filterIndex is cast straight to ColormapTypes, so it must stay within the range the Up
         ' and Down handlers enforce.
-        ColorMapApplier.Execute(InputArrayConverter.Execute(_colorFrame), DefaultHolder46.Execute(_colorFrame), CType(_filterIndex, ColormapTypes))
-        DefaultHolder51.Execute(InputArrayConverter.Execute(_colorFrame), DefaultHolder46.Execute(_colorFrame), CType(BinaryResourceReader.ReadInt32(1652), FlipMode))
-        Dim source As InputArray = InputArrayConverter.Execute(_colorFrame)
-        Dim destination As OutputArray = DefaultHolder46.Execute(_colorFrame)
+        Cv2.ApplyColorMap(_colorFrame, _colorFrame, CType(_filterIndex, ColormapTypes))
+        Cv2.Flip(_colorFrame, _colorFrame, CType(BinaryResourceReader.ReadInt32(1652), FlipMode))
+        Dim source As InputArray = _colorFrame
+        Dim destination As OutputArray = _colorFrame
         Dim targetSize As New OpenCvSharp.Size
         SizeInitializer.Initialize(targetSize)
         DefaultHolder08.Execute(source, destination, targetSize, BinaryResourceReader.ReadDouble(1656), BinaryResourceReader.ReadDouble(1664), CType(BinaryResourceReader.ReadInt32(1672), InterpolationFlags))
 
-        SelfInstanceHolder064.Invoke(ViewerWindowLocator.Invoke(Me), _colorFrame)
+        _heatBarPictureBox.ImageIpl = _colorFrame
     End Sub
     Private Sub OnFilterUpClick(sender As Object, e As EventArgs)
         ' _filterIndex is a Byte, and VB arithmetic is overflow-checked. The bound test keeps the
@@ -46,7 +46,7 @@ Partial Public NotInheritable Class ImageViewerForm
 
         ' The label is updated before the preview is redrawn, so it names the scheme the new image
         ' uses.
-        SharedHolder86.Invoke(SelfInstanceHolder062.Invoke(Me), SelfInstanceHolder103.Execute(_filterIndex))
+        labelColorSchemes.Text = CType(_filterIndex, ColormapTypes).ToString()
 
         RefreshPreview()
 
@@ -58,18 +58,18 @@ Partial Public NotInheritable Class ImageViewerForm
             _filterIndex += BinaryResourceReader.ReadInt32(1688)
         End If
 
-        SharedHolder86.Invoke(SelfInstanceHolder062.Invoke(Me), SelfInstanceHolder103.Execute(_filterIndex))
+        labelColorSchemes.Text = CType(_filterIndex, ColormapTypes).ToString()
 
         RefreshPreview()
 
     End Sub
     Private Sub InitializeGrid(sender As Object, e As EventArgs)
         ' If neither mode is checked, _command and _alarmCounter keep their previous values.
-        If (SelfInstanceHolder067.Invoke(InstanceHolder17.Invoke(Me))) Then
+        If radioButton8by8.Checked Then
             _command = BinaryResourceReader.ReadInt32(1692)
             _alarmCounter = BinaryResourceReader.ReadInt32(1696)
 
-        ElseIf (SelfInstanceHolder067.Invoke(ModeFourLocator.Invoke(Me))) Then
+        ElseIf radioButton16by16.Checked Then
 
             _command = BinaryResourceReader.ReadInt32(1700)
             _alarmCounter = BinaryResourceReader.ReadInt32(1704)
@@ -102,19 +102,19 @@ Partial Public NotInheritable Class ImageViewerForm
     Private Sub OnMouseDownSelect(sender As Object, e As MouseEventArgs)
         If CInt(MouseButtonReader.Invoke(e)) = BinaryResourceReader.ReadInt32(1724) Then
 
-            If (SelfInstanceHolder067.Invoke(SharedHolder23.Invoke(Me))) Then
+            If radioButtonArea.Checked Then
 
-                OverlayRenderer.Invoke(Me, OverlayValueProvider.Execute())
+                Cursor = Cursors.Cross
                 _drawOverlay = BinaryResourceReader.ReadInt32(1728) <> 0
                 ' The press point is the anchor for the drag, and it is stored in the selection
                 ' arrays below.
-                _anchorPoint = New System.Drawing.Point(InstanceHolder56.Invoke(e), SelfInstanceHolder053.Invoke(e))
+                _anchorPoint = New System.Drawing.Point(e.X, e.Y)
 
-                _xCoords(BinaryResourceReader.ReadInt32(1732)) = DefaultHolder30.Execute(_anchorPoint)
+                _xCoords(BinaryResourceReader.ReadInt32(1732)) = _anchorPoint.X
 
-                _yCoords(BinaryResourceReader.ReadInt32(1736)) = DefaultHolder45.Execute(_anchorPoint)
+                _yCoords(BinaryResourceReader.ReadInt32(1736)) = _anchorPoint.Y
 
-            ElseIf (SelfInstanceHolder067.Invoke(FormEnabledProvider.Invoke(Me))) Then
+            ElseIf radioButtonAlldata.Checked Then
 
             End If
         End If
@@ -141,50 +141,50 @@ Partial Public NotInheritable Class ImageViewerForm
         _selection.Width = _widths(BinaryResourceReader.ReadInt32(1804)) - _xCoords(BinaryResourceReader.ReadInt32(1808))
         _selection.Height = _heights(BinaryResourceReader.ReadInt32(1812)) - _yCoords(BinaryResourceReader.ReadInt32(1816))
 
-        If (SelfInstanceHolder067.Invoke(InstanceHolder70.Invoke(Me))) Then
+        If radioButtonNormal.Checked Then
 
             ' Integer division turns pixels into cells, and the index is row-major. For example,
             ' with _scale 10, x 35, y 22 and _command 8, the result is 3 + 2 * 8 = 19.
             _cellResults(BinaryResourceReader.ReadInt32(1820)) = _cellWidths(BinaryResourceReader.ReadInt32(1824)) \ _scale + (_cellHeights(BinaryResourceReader.ReadInt32(1828)) \ _scale) * _command
 
-        ElseIf (SelfInstanceHolder067.Invoke(SelfInstanceHolder095.Invoke(Me))) Then
+        ElseIf radioButtonMirror.Checked Then
 
             ' In this mode the column is counted from the right edge, and the row is unchanged.
             _cellResults(BinaryResourceReader.ReadInt32(1832)) = _command - BinaryResourceReader.ReadInt32(1836) - _cellWidths(BinaryResourceReader.ReadInt32(1840)) \ _scale + (_cellHeights(BinaryResourceReader.ReadInt32(1844)) \ _scale) * _command
 
         End If
-        If (SelfInstanceHolder067.Invoke(InstanceHolder70.Invoke(Me))) Then
+        If radioButtonNormal.Checked Then
 
             Dim targetLabel As Label = LabelLocator.Invoke(Me)
             Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(1848))
             parts(BinaryResourceReader.ReadInt32(1852)) = StringResourceReader.ReadString(773)
             ' Every value is shown in sensor cells (pixels \ _scale), not screen pixels.
-            parts(BinaryResourceReader.ReadInt32(1856)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_xCoords(BinaryResourceReader.ReadInt32(1860)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1856)) = Convert.ToString(Strings.Format(_xCoords(BinaryResourceReader.ReadInt32(1860)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(1864)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(1868)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_yCoords(BinaryResourceReader.ReadInt32(1872)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1868)) = Convert.ToString(Strings.Format(_yCoords(BinaryResourceReader.ReadInt32(1872)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(1876)) = StringResourceReader.ReadString(798)
-            parts(BinaryResourceReader.ReadInt32(1880)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_widths(BinaryResourceReader.ReadInt32(1884)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1880)) = Convert.ToString(Strings.Format(_widths(BinaryResourceReader.ReadInt32(1884)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(1888)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(1892)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_heights(BinaryResourceReader.ReadInt32(1896)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1892)) = Convert.ToString(Strings.Format(_heights(BinaryResourceReader.ReadInt32(1896)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(1900)) = StringResourceReader.ReadString(815)
-            SharedHolder86.Invoke(targetLabel, DefaultHolder23.Execute(parts))
+            targetLabel.Text = String.Concat(parts)
 
-        ElseIf (SelfInstanceHolder067.Invoke(SelfInstanceHolder095.Invoke(Me))) Then
+        ElseIf radioButtonMirror.Checked Then
 
             Dim targetLabel As Label = LabelLocator.Invoke(Me)
             Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(1904))
             parts(BinaryResourceReader.ReadInt32(1908)) = StringResourceReader.ReadString(773)
             ' Only the x values are mirrored in this mode; y and height are shown as in the other
             ' branch.
-            parts(BinaryResourceReader.ReadInt32(1912)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_command - BinaryResourceReader.ReadInt32(1916) - _xCoords(BinaryResourceReader.ReadInt32(1920)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1912)) = Convert.ToString(Strings.Format(_command - BinaryResourceReader.ReadInt32(1916) - _xCoords(BinaryResourceReader.ReadInt32(1920)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(1924)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(1928)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_yCoords(BinaryResourceReader.ReadInt32(1932)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1928)) = Convert.ToString(Strings.Format(_yCoords(BinaryResourceReader.ReadInt32(1932)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(1936)) = StringResourceReader.ReadString(798)
-            parts(BinaryResourceReader.ReadInt32(1940)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_command - BinaryResourceReader.ReadInt32(1944) - _widths(BinaryResourceReader.ReadInt32(1948)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1940)) = Convert.ToString(Strings.Format(_command - BinaryResourceReader.ReadInt32(1944) - _widths(BinaryResourceReader.ReadInt32(1948)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(1952)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(1956)) = SharedHolder32.Invoke(SelfInstanceHolder130.Execute(_heights(BinaryResourceReader.ReadInt32(1960)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(1956)) = Convert.ToString(Strings.Format(_heights(BinaryResourceReader.ReadInt32(1960)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(1964)) = StringResourceReader.ReadString(815)
-            SharedHolder86.Invoke(targetLabel, DefaultHolder23.Execute(parts))
+            targetLabel.Text = String.Concat(parts)
 
         End If
 

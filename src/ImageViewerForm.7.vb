@@ -20,7 +20,7 @@ Partial Public NotInheritable Class ImageViewerForm
             _minArea = BinaryResourceReader.ReadInt32(2396)
         End If
 
-        SharedHolder86.Invoke(SelfInstanceHolder058.Invoke(Me), SharedHolder32.Invoke(SelfInstanceHolder130.Call(_lowerLimit, StringResourceReader.ReadString(883))))
+        lbInterval.Text = Convert.ToString(Strings.Format(_lowerLimit, StringResourceReader.ReadString(883)))
     End Sub
 
     Private Sub ZoomOutClick(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -34,7 +34,7 @@ Partial Public NotInheritable Class ImageViewerForm
             _minArea = BinaryResourceReader.ReadInt32(2412)
         End If
 
-        SharedHolder86.Invoke(SelfInstanceHolder058.Invoke(Me), SharedHolder32.Invoke(SelfInstanceHolder130.Call(_lowerLimit, StringResourceReader.ReadString(883))))
+        lbInterval.Text = Convert.ToString(Strings.Format(_lowerLimit, StringResourceReader.ReadString(883)))
     End Sub
 
     Private Sub UpdateInfoLabel(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -57,41 +57,41 @@ Partial Public NotInheritable Class ImageViewerForm
 
         remainder = BinaryResourceReader.ReadInt32(2436)
 
-        If SelfInstanceHolder067.Invoke(InstanceHolder70.Invoke(Me)) = True Then
+        If radioButtonNormal.Checked Then
             Dim targetLabel As Label = LabelLocator.Invoke(Me)
             Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(2440))
             parts(BinaryResourceReader.ReadInt32(2444)) = StringResourceReader.ReadString(773)
             ' Integer division by _scale truncates, so 7 \ 2 shows 3. A _scale of zero throws.
-            parts(BinaryResourceReader.ReadInt32(2448)) = SharedHolder32.Invoke(SelfInstanceHolder130.Call(_xCoords(BinaryResourceReader.ReadInt32(2452)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2448)) = Convert.ToString(Strings.Format(_xCoords(BinaryResourceReader.ReadInt32(2452)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2456)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(2460)) = SharedHolder32.Invoke(SelfInstanceHolder130.Call(_yCoords(BinaryResourceReader.ReadInt32(2464)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2460)) = Convert.ToString(Strings.Format(_yCoords(BinaryResourceReader.ReadInt32(2464)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2468)) = StringResourceReader.ReadString(798)
-            parts(BinaryResourceReader.ReadInt32(2472)) = SharedHolder32.Invoke(SelfInstanceHolder130.Call(_widths(BinaryResourceReader.ReadInt32(2476)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2472)) = Convert.ToString(Strings.Format(_widths(BinaryResourceReader.ReadInt32(2476)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2480)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(2484)) = SharedHolder32.Invoke(SelfInstanceHolder130.Call(_heights(BinaryResourceReader.ReadInt32(2488)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2484)) = Convert.ToString(Strings.Format(_heights(BinaryResourceReader.ReadInt32(2488)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2492)) = StringResourceReader.ReadString(815)
 
-            SharedHolder86.Invoke(targetLabel, DefaultHolder23.Call(parts))
+            targetLabel.Text = String.Concat(parts)
 
-        ElseIf SelfInstanceHolder067.Invoke(SelfInstanceHolder095.Invoke(Me)) = True Then
+        ElseIf radioButtonMirror.Checked Then
             Dim targetLabel As Label = LabelLocator.Invoke(Me)
             Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(2496))
             parts(BinaryResourceReader.ReadInt32(2500)) = StringResourceReader.ReadString(773)
-            parts(BinaryResourceReader.ReadInt32(2504)) = SharedHolder32.Invoke(SelfInstanceHolder130.Call(_command - BinaryResourceReader.ReadInt32(2508) - _xCoords(BinaryResourceReader.ReadInt32(2512)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2504)) = Convert.ToString(Strings.Format(_command - BinaryResourceReader.ReadInt32(2508) - _xCoords(BinaryResourceReader.ReadInt32(2512)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2516)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(2520)) = SharedHolder32.Invoke(SelfInstanceHolder130.Call(_yCoords(BinaryResourceReader.ReadInt32(2524)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2520)) = Convert.ToString(Strings.Format(_yCoords(BinaryResourceReader.ReadInt32(2524)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2528)) = StringResourceReader.ReadString(798)
-            parts(BinaryResourceReader.ReadInt32(2532)) = SharedHolder32.Invoke(SelfInstanceHolder130.Call(_command - BinaryResourceReader.ReadInt32(2536) - _widths(BinaryResourceReader.ReadInt32(2540)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2532)) = Convert.ToString(Strings.Format(_command - BinaryResourceReader.ReadInt32(2536) - _widths(BinaryResourceReader.ReadInt32(2540)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2544)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(2548)) = SharedHolder32.Invoke(SelfInstanceHolder130.Call(_heights(BinaryResourceReader.ReadInt32(2552)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2548)) = Convert.ToString(Strings.Format(_heights(BinaryResourceReader.ReadInt32(2552)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2556)) = StringResourceReader.ReadString(815)
 
-            SharedHolder86.Invoke(targetLabel, DefaultHolder23.Call(parts))
+            targetLabel.Text = String.Concat(parts)
         End If
     End Sub
 
     Private Sub SyncPendingFlag(ByVal sender As Object, ByVal e As System.EventArgs)
-        If Global.Enabled.Invoke(SelfInstanceHolder017.Invoke(Me)) Then
+        If checkBoxFir.Checked Then
             ' Resetting FilterBank.Length restarts the warm-up in EncodeSamples, so filtered
             ' output is held back again until the length grows past its threshold.
             FilterBank.Length = BinaryResourceReader.ReadInt32(2560)
@@ -114,12 +114,12 @@ Partial Public NotInheritable Class ImageViewerForm
             End Try
         End If
 
-        If SharedHolder68.Invoke(SourceFormReader.Invoke(Me)) Then
-            SelfInstanceHolder077.Invoke(SourceFormReader.Invoke(Me))
+        If serialPort1.IsOpen Then
+            serialPort1.Close()
         End If
 
 
-        SelfInstanceHolder096.Invoke(_captureTimer)
+        _captureTimer.Dispose()
     End Sub
 
     Private Overloads Sub OnFormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
@@ -144,8 +144,8 @@ Partial Public NotInheritable Class ImageViewerForm
             result = BinaryResourceReader.ReadInt32(2608)
 
             If _autoCalibrate Then
-                If Global.Enabled.Invoke(SharedHolder78.Invoke(Me)) Then
-                    SelfInstanceHolder009.Invoke(SharedHolder78.Invoke(Me), BinaryResourceReader.ReadInt32(2612))
+                If checkBoxRec.Checked Then
+                    checkBoxRec.Checked = BinaryResourceReader.ReadInt32(2612)
                 End If
             End If
         Else
@@ -164,11 +164,11 @@ Partial Public NotInheritable Class ImageViewerForm
         ' These releases run after the dialog unless it kept the window open. Any code that still
         ' draws from these frames must stop before this point.
         If Not e.Cancel Then
-            SelfInstanceHolder073.Invoke(_colorFrame2)
-            SelfInstanceHolder073.Invoke(_edgeFrame)
-            SelfInstanceHolder073.Invoke(_currentFrame)
-            SelfInstanceHolder073.Invoke(_colorFrame)
-            SelfInstanceHolder073.Invoke(_frame)
+            _colorFrame2.Dispose()
+            _edgeFrame.Dispose()
+            _currentFrame.Dispose()
+            _colorFrame.Dispose()
+            _frame.Dispose()
         End If
     End Sub
 

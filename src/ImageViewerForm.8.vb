@@ -5,26 +5,26 @@ Partial Public NotInheritable Class ImageViewerForm
     Inherits Form
 
     Private Sub CheckWindowSize(ByVal sender As Object, ByVal e As EventArgs)
-        If SelfInstanceHolder046.Run(SharedHolder19.Invoke(SharedHolder62.Invoke(Me)), SharedHolder19.Invoke(SharedHolder67.Invoke(Me))) >= BinaryResourceReader.ReadInt32(2940) Then
-            ValueSetter.Invoke(SharedHolder62.Invoke(Me), DefaultHolder03.Run(SharedHolder19.Invoke(SharedHolder67.Invoke(Me)), 1D))
+        If Decimal.Compare(_numericUpDownScaleMinFixed.Value, _numericUpDownScaleMaxFixed.Value) >= BinaryResourceReader.ReadInt32(2940) Then
+            _numericUpDownScaleMinFixed.Value = Decimal.Subtract(_numericUpDownScaleMaxFixed.Value, 1D)
         End If
     End Sub
 
     Private Sub WriteSettings(ByVal sender As Object, ByVal e As EventArgs)
-        If SharedHolder05.Invoke(LogCheckBoxLocator.Invoke(Me)) = BinaryResourceReader.ReadInt32(2944) Then
+        If _checkBoxSaveTemp.CheckState = BinaryResourceReader.ReadInt32(2944) Then
             Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(2948))
             parts(BinaryResourceReader.ReadInt32(2952)) = _deviceName
             ' The device name and date parts make up the file name, so each day's readings go to
             ' their own file.
-            parts(BinaryResourceReader.ReadInt32(2956)) = SelfInstanceHolder130.Run(InstanceHolder05.Run(), StringResourceReader.ReadString(1638))
-            Dim stamp As Date = InstanceHolder05.Run()
-            parts(BinaryResourceReader.ReadInt32(2960)) = SelfInstanceHolder130.Run(InstanceHolder43.Run(stamp), StringResourceReader.ReadString(1670))
-            stamp = InstanceHolder05.Run()
-            parts(BinaryResourceReader.ReadInt32(2964)) = SelfInstanceHolder130.Run(DatePartReader.Run(stamp), StringResourceReader.ReadString(1677))
-            stamp = InstanceHolder05.Run()
-            parts(BinaryResourceReader.ReadInt32(2968)) = SelfInstanceHolder130.Run(DefaultHolder18.Run(stamp), StringResourceReader.ReadString(1684))
+            parts(BinaryResourceReader.ReadInt32(2956)) = Strings.Format(Now, StringResourceReader.ReadString(1638))
+            Dim stamp As Date = Now
+            parts(BinaryResourceReader.ReadInt32(2960)) = Strings.Format(DateAndTime.Hour(stamp), StringResourceReader.ReadString(1670))
+            stamp = Now
+            parts(BinaryResourceReader.ReadInt32(2964)) = Strings.Format(DateAndTime.Minute(stamp), StringResourceReader.ReadString(1677))
+            stamp = Now
+            parts(BinaryResourceReader.ReadInt32(2968)) = Strings.Format(DateAndTime.Second(stamp), StringResourceReader.ReadString(1684))
             parts(BinaryResourceReader.ReadInt32(2972)) = StringResourceReader.ReadString(684)
-            _outputPath = DefaultHolder23.Run(parts)
+            _outputPath = String.Concat(parts)
         Else
             ' When logging is off the counter returns to its start value, so the next log starts
             ' counting afresh.
@@ -34,28 +34,28 @@ Partial Public NotInheritable Class ImageViewerForm
 
 #Region "Timer for data"
     Private Sub WriteLogEntry2()
-        If Global.Enabled.Invoke(LogCheckBoxLocator.Invoke(Me)) Then
+        If _checkBoxSaveTemp.Checked Then
             Dim sLine As String
-            If SelfInstanceHolder067.Invoke(SharedHolder23.Invoke(Me)) Then
+            If radioButtonArea.Checked Then
                 Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(2980))
-                parts(BinaryResourceReader.ReadInt32(2984)) = SelfInstanceHolder130.Run(_fileSequence, StringResourceReader.ReadString(1691))
-                parts(BinaryResourceReader.ReadInt32(2988)) = SelfInstanceHolder130.Run(_lastCaptureTime, StringResourceReader.ReadString(1708))
+                parts(BinaryResourceReader.ReadInt32(2984)) = Strings.Format(_fileSequence, StringResourceReader.ReadString(1691))
+                parts(BinaryResourceReader.ReadInt32(2988)) = Strings.Format(_lastCaptureTime, StringResourceReader.ReadString(1708))
                 parts(BinaryResourceReader.ReadInt32(2992)) = StringResourceReader.ReadString(720)
                 ' Dividing by a Single gives a floating result, so the raw table reading is scaled
                 ' before it is formatted.
-                parts(BinaryResourceReader.ReadInt32(2996)) = SharedHolder32.Invoke(SelfInstanceHolder130.Run(_centerTable(BinaryResourceReader.ReadInt32(3000)) / BinaryResourceReader.ReadSingle(3004), StringResourceReader.ReadString(731)))
+                parts(BinaryResourceReader.ReadInt32(2996)) = Convert.ToString(Strings.Format(_centerTable(BinaryResourceReader.ReadInt32(3000)) / BinaryResourceReader.ReadSingle(3004), StringResourceReader.ReadString(731)))
                 parts(BinaryResourceReader.ReadInt32(3008)) = StringResourceReader.ReadString(742)
-                parts(BinaryResourceReader.ReadInt32(3012)) = SharedHolder32.Invoke(SelfInstanceHolder130.Run(_borderTable(BinaryResourceReader.ReadInt32(3016)) / BinaryResourceReader.ReadSingle(3020), StringResourceReader.ReadString(731)))
-                sLine = DefaultHolder23.Run(parts)
-            ElseIf SelfInstanceHolder067.Invoke(SharedHolder50.Invoke(Me)) Then
+                parts(BinaryResourceReader.ReadInt32(3012)) = Convert.ToString(Strings.Format(_borderTable(BinaryResourceReader.ReadInt32(3016)) / BinaryResourceReader.ReadSingle(3020), StringResourceReader.ReadString(731)))
+                sLine = String.Concat(parts)
+            ElseIf radioButtonAlldata.Checked Then
                 Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(3024))
-                parts(BinaryResourceReader.ReadInt32(3028)) = SelfInstanceHolder130.Run(_fileSequence, StringResourceReader.ReadString(1691))
-                parts(BinaryResourceReader.ReadInt32(3032)) = SelfInstanceHolder130.Run(_lastCaptureTime, StringResourceReader.ReadString(1767))
+                parts(BinaryResourceReader.ReadInt32(3028)) = Strings.Format(_fileSequence, StringResourceReader.ReadString(1691))
+                parts(BinaryResourceReader.ReadInt32(3032)) = Strings.Format(_lastCaptureTime, StringResourceReader.ReadString(1767))
                 parts(BinaryResourceReader.ReadInt32(3036)) = StringResourceReader.ReadString(720)
-                parts(BinaryResourceReader.ReadInt32(3040)) = SharedHolder32.Invoke(SelfInstanceHolder130.Run(_frameWidth, StringResourceReader.ReadString(731)))
+                parts(BinaryResourceReader.ReadInt32(3040)) = Convert.ToString(Strings.Format(_frameWidth, StringResourceReader.ReadString(731)))
                 parts(BinaryResourceReader.ReadInt32(3044)) = StringResourceReader.ReadString(742)
-                parts(BinaryResourceReader.ReadInt32(3048)) = SharedHolder32.Invoke(SelfInstanceHolder130.Run(_frameHeight, StringResourceReader.ReadString(731)))
-                sLine = DefaultHolder23.Run(parts)
+                parts(BinaryResourceReader.ReadInt32(3048)) = Convert.ToString(Strings.Format(_frameHeight, StringResourceReader.ReadString(731)))
+                sLine = String.Concat(parts)
             Else
                 sLine = ""
             End If
@@ -67,9 +67,9 @@ Partial Public NotInheritable Class ImageViewerForm
             _flipHorizontal = BinaryResourceReader.ReadInt32(3064) <> 0
             ' The writer is opened, written, flushed and closed on every entry, so the file is not
             ' held open between readings.
-            _logWriter = InstanceHolder19.Run(_outputPath, BinaryResourceReader.ReadInt32(3068) <> 0, InstanceHolder66.Run())
-            SelfInstanceHolder036.Invoke(_logWriter, sLine)
-            SelfInstanceHolder112.Invoke(_logWriter)
+            _logWriter = New IO.StreamWriter(_outputPath, BinaryResourceReader.ReadInt32(3068) <> 0, System.Text.Encoding.Default)
+            _logWriter.WriteLine(sLine)
+            _logWriter.Flush()
             InstanceHolder40.Invoke(_logWriter)
             _flipHorizontal = BinaryResourceReader.ReadInt32(3072) <> 0
             sLine = StringHolder.Text
@@ -80,16 +80,16 @@ Partial Public NotInheritable Class ImageViewerForm
 #Region "Timer for update ui"
     Private Sub UpdateRecording(ByVal sender As Object, ByVal e As EventArgs)
         'Update UI
-        If SharedHolder68.Invoke(SourceFormReader.Invoke(Me)) Then
+        If serialPort1.IsOpen Then
             ' The close request is reset before the controls change, so this shutdown block runs
             ' once per request.
             If _closeMode = BinaryResourceReader.ReadInt32(3076) Then
                 _closeMode = CByte(BinaryResourceReader.ReadInt32(3080))
-                SharedHolder02.Invoke(InstanceHolder17.Invoke(Me), BinaryResourceReader.ReadInt32(3084) <> 0)
-                SharedHolder02.Invoke(ModeFourLocator.Invoke(Me), BinaryResourceReader.ReadInt32(3088) <> 0)
-                If CheckedStateReader.Invoke(SharedHolder78.Invoke(Me)) Then
-                    SharedHolder02.Invoke(SharedHolder78.Invoke(Me), BinaryResourceReader.ReadInt32(3092) <> 0)
-                    SelfInstanceHolder009.Invoke(SharedHolder78.Invoke(Me), BinaryResourceReader.ReadInt32(3096) <> 0)
+                radioButton8by8.Enabled = BinaryResourceReader.ReadInt32(3084) <> 0
+                radioButton16by16.Enabled = BinaryResourceReader.ReadInt32(3088) <> 0
+                If checkBoxRec.Checked Then
+                    checkBoxRec.Enabled = BinaryResourceReader.ReadInt32(3092) <> 0
+                    checkBoxRec.Checked = BinaryResourceReader.ReadInt32(3096) <> 0
                     _isMirrored = BinaryResourceReader.ReadInt32(3100) <> 0
                 End If
                 ' Stop video recording
@@ -97,52 +97,52 @@ Partial Public NotInheritable Class ImageViewerForm
                     ' The recording flag is cleared and the field replaced right after the writer
                     ' is released, so later ticks never write frames to a released writer.
                     _autoCalibrate = BinaryResourceReader.ReadInt32(3104) <> 0
-                    SelfInstanceHolder073.Invoke(_videoWriter)
+                    _videoWriter.Dispose()
                     _videoWriter = VideoWriterHolder.Video
                 End If
                 SelfInstanceHolder104.Invoke(_captureTimer, BinaryResourceReader.ReadInt32(3108), BinaryResourceReader.ReadInt32(3112))
             End If
-            SelfInstanceHolder077.Invoke(SourceFormReader.Invoke(Me))
+            serialPort1.Close()
 
             ' The state is read again because the call just before it can change it; this catches
             ' a change made during this tick.
-            If Not SharedHolder68.Invoke(SourceFormReader.Invoke(Me)) Then
-                SharedHolder77.Invoke(SharedHolder36.Invoke(Me), SelfInstanceHolder010.Run(BinaryResourceReader.ReadInt32(3116), BinaryResourceReader.ReadInt32(3120), BinaryResourceReader.ReadInt32(3124)))
-                SharedHolder86.Invoke(SharedHolder36.Invoke(Me), StringResourceReader.ReadString(1472))
+            If Not serialPort1.IsOpen Then
+                _comStatusLabel.BackColor = Color.FromArgb(BinaryResourceReader.ReadInt32(3116), BinaryResourceReader.ReadInt32(3120), BinaryResourceReader.ReadInt32(3124))
+                _comStatusLabel.Text = StringResourceReader.ReadString(1472)
             End If
 
             ' The alarm flag is reset before the sound plays, so one alarm gives one sound, not
             ' one sound per tick.
             If _alarmState = BinaryResourceReader.ReadInt32(3128) Then
                 _alarmState = CByte(BinaryResourceReader.ReadInt32(3132))
-                SelfInstanceHolder057.Invoke(InstanceHolder01.Invoke(ResourceHolder.Entry))
+                Call New Media.SoundPlayer(ResourceHolder.Entry).Play()
             End If
         End If
     End Sub
 #End Region
 
     Private Sub SendPacket(ByVal command As UShort)
-        SelfInstanceHolder019.Invoke(SourceFormReader.Invoke(Me))
+        serialPort1.DiscardInBuffer()
         Dim value As Integer = BinaryResourceReader.ReadInt32(3140)
         ' Every slot written here must fit inside _packetBuffer, which has to be allocated before
         ' the first call or the assignment throws.
-        _packetBuffer(BinaryResourceReader.ReadInt32(3136)) = InstanceHolder34.Run(ByteValueReader.Run(value))
+        _packetBuffer(BinaryResourceReader.ReadInt32(3136)) = CByte(value)
         value = BinaryResourceReader.ReadInt32(3148)
-        _packetBuffer(BinaryResourceReader.ReadInt32(3144)) = InstanceHolder34.Run(ByteValueReader.Run(value))
+        _packetBuffer(BinaryResourceReader.ReadInt32(3144)) = CByte(value)
         value = BinaryResourceReader.ReadInt32(3156)
-        _packetBuffer(BinaryResourceReader.ReadInt32(3152)) = InstanceHolder34.Run(ByteValueReader.Run(value))
+        _packetBuffer(BinaryResourceReader.ReadInt32(3152)) = CByte(value)
 
         ' The command goes out as two separate bytes: the shifted upper part here and the masked
         ' remainder in the next slot.
         Dim highPart As UShort = command >> BinaryResourceReader.ReadInt32(3164)
-        _packetBuffer(BinaryResourceReader.ReadInt32(3160)) = InstanceHolder34.Run(InstanceHolder57.Run(highPart))
+        _packetBuffer(BinaryResourceReader.ReadInt32(3160)) = CByte(highPart)
         value = command And BinaryResourceReader.ReadInt32(3172)
-        _packetBuffer(BinaryResourceReader.ReadInt32(3168)) = InstanceHolder34.Run(ByteValueReader.Run(value))
+        _packetBuffer(BinaryResourceReader.ReadInt32(3168)) = CByte(value)
         value = BinaryResourceReader.ReadInt32(3180)
-        _packetBuffer(BinaryResourceReader.ReadInt32(3176)) = InstanceHolder34.Run(ByteValueReader.Run(value))
+        _packetBuffer(BinaryResourceReader.ReadInt32(3176)) = CByte(value)
         ' The buffer is sent only after all six slots are filled, so a packet never goes out half
         ' built.
-        SelfInstanceHolder037.Invoke(SourceFormReader.Invoke(Me), _packetBuffer, BinaryResourceReader.ReadInt32(3184), BinaryResourceReader.ReadInt32(3188))
+        serialPort1.Write(_packetBuffer, BinaryResourceReader.ReadInt32(3184), BinaryResourceReader.ReadInt32(3188))
     End Sub
 
     <DebuggerNonUserCode()>
@@ -151,7 +151,7 @@ Partial Public NotInheritable Class ImageViewerForm
             ' Components are released only on an explicit Dispose call, not from finalization, and
             ' the Finally step still runs if releasing them throws.
             If disposing AndAlso _components IsNot Nothing Then
-                SharedHolder40.Invoke(_components)
+                _components.Dispose()
             End If
         Finally
             MyBase.Dispose(disposing)
