@@ -24,16 +24,16 @@ Partial Public NotInheritable Class ImageViewerForm
     ''' </summary>
     Private Sub UpdateHistory()
         If _autoScaleCheckBox.Checked Then
-            _filterCoefficientsA(_historyIndex) = _pointsY(0)
-            _filterCoefficientsB(_historyIndex) = _pointsY(_frameIndex)
-            _historyIndex = CByte((_historyIndex + 1) Mod _filterCoefficientsA.Length)
+            _minHistory(_historyIndex) = _sortedReadings(0)
+            _maxHistory(_historyIndex) = _sortedReadings(_lastPixel)
+            _historyIndex = CByte((_historyIndex + 1) Mod _minHistory.Length)
             _historyFull = _historyFull OrElse _historyIndex = 0
-            Dim count As Integer = If(_historyFull, _filterCoefficientsA.Length, _historyIndex)
-            _hysteresisValue = _filterCoefficientsA.Take(count).Average()
-            _alarmLowerLimit = _filterCoefficientsB.Take(count).Average()
+            Dim count As Integer = If(_historyFull, _minHistory.Length, _historyIndex)
+            _displayMin = _minHistory.Take(count).Average()
+            _displayMax = _maxHistory.Take(count).Average()
         Else
-            _hysteresisValue = _numericUpDownScaleMinFixed.Value * 10
-            _alarmLowerLimit = _numericUpDownScaleMaxFixed.Value * 10
+            _displayMin = _numericUpDownScaleMinFixed.Value * 10
+            _displayMax = _numericUpDownScaleMaxFixed.Value * 10
         End If
     End Sub
 
@@ -42,23 +42,23 @@ Partial Public NotInheritable Class ImageViewerForm
     ''' limit, and clears it once the reading is back by twice the hysteresis.
     ''' </summary>
     Private Sub ProcessFrame()
-        Dim hottest As Integer = If(radioButtonArea.Checked, _centerTable(0), _pointsX.Max())
-        Dim coldest As Integer = If(radioButtonArea.Checked, _borderTable(0), _pointsX.Min())
+        Dim hottest As Integer = If(radioButtonArea.Checked, _areaMax(0), _readings.Max())
+        Dim coldest As Integer = If(radioButtonArea.Checked, _areaMin(0), _readings.Min())
         Dim band As Integer = CInt(numericUpDownHysteresis.Value * 20)
-        If _alarmMode = 0 Then
-            If (checkBoxHighArea1.Checked AndAlso hottest > _highThreshold) OrElse (checkBoxLowArea1.Checked AndAlso coldest < _gainValue) Then
-                _alarmMode = 1
+        If _alarmRaised = 0 Then
+            If (checkBoxHighArea1.Checked AndAlso hottest > _highAlarmLevel) OrElse (checkBoxLowArea1.Checked AndAlso coldest < _lowAlarmLevel) Then
+                _alarmRaised = 1
                 If Not checkBoxAlarmSoundOff.Checked Then
-                    _alarmState = 1
+                    _alarmSounding = 1
                     Call New Media.SoundPlayer(ResourceHolder.Resource).Play()
                 End If
                 If checkBoxSaveAlarm.Checked Then
-                    Cv2.ImWrite(IO.Path.Combine(_archiveFolder, "alarm_" & Now.ToString("yyyyMMdd_HHmmss_fff") & ".png"), _frame)
+                    Cv2.ImWrite(IO.Path.Combine(_alarmFolder, "alarm_" & Now.ToString("yyyyMMdd_HHmmss_fff") & ".png"), _frame)
                 End If
             End If
-        ElseIf Not (checkBoxHighArea1.Checked AndAlso hottest >= _highThreshold - band) AndAlso Not (checkBoxLowArea1.Checked AndAlso coldest <= _gainValue + band) Then
-            _alarmMode = 0
-            _alarmState = 0
+        ElseIf Not (checkBoxHighArea1.Checked AndAlso hottest >= _highAlarmLevel - band) AndAlso Not (checkBoxLowArea1.Checked AndAlso coldest <= _lowAlarmLevel + band) Then
+            _alarmRaised = 0
+            _alarmSounding = 0
         End If
     End Sub
 
@@ -83,21 +83,21 @@ Partial Public NotInheritable Class ImageViewerForm
         If checkBoxIir.Checked Then
             SignalFilter.SampleCount = 0
         End If
-        _isComConnected = checkBoxIir.Checked
+        _iirEnabled = checkBoxIir.Checked
     End Sub
 
     Private Sub HandleRecCheckedChanged(sender As Object, e As EventArgs)
         If checkBoxRec.Checked Then
-            _videoWriter = New VideoWriter(IO.Path.Combine(_responseText, "video_" & Now.ToString("yyyyMMdd_HHmmss") & ".avi"), FourCC.MJPG, _minArea, _frame.Size())
-            _autoCalibrate = True
-        ElseIf _autoCalibrate Then
-            _autoCalibrate = False
+            _videoWriter = New VideoWriter(IO.Path.Combine(_videoFolder, "video_" & Now.ToString("yyyyMMdd_HHmmss") & ".avi"), FourCC.MJPG, _framesPerSecond, _frame.Size())
+            _isRecording = True
+        ElseIf _isRecording Then
+            _isRecording = False
             _videoWriter.Dispose()
             _videoWriter = VideoWriterHolder.Video
         End If
     End Sub
 
     Private Sub HandleCaptureClick(sender As Object, e As EventArgs)
-        Cv2.ImWrite(IO.Path.Combine(_commandText, "capture_" & Now.ToString("yyyyMMdd_HHmmss_fff") & ".png"), _frame)
+        Cv2.ImWrite(IO.Path.Combine(_captureFolder, "capture_" & Now.ToString("yyyyMMdd_HHmmss_fff") & ".png"), _frame)
     End Sub
 End Class

@@ -21,10 +21,10 @@ Partial Public NotInheritable Class ImageViewerForm
 
         If serialPort1.IsOpen Then
             ' The first two bytes, high byte first, are taken as the frame length. The frame is read
-            ' only when it equals _alarmCounter; otherwise the input buffer is dropped so the next
+            ' only when it equals _expectedFrameLength; otherwise the input buffer is dropped so the next
             ' call starts clean.
             _frameLength = CUShort(serialPort1.ReadByte * 256 + serialPort1.ReadByte)
-            If _frameLength = _alarmCounter Then
+            If _frameLength = _expectedFrameLength Then
                 _frameBuffer = New Byte(_frameLength - BinaryResourceReader.ReadInt32(208) + BinaryResourceReader.ReadInt32(212) - 1) {}
                 Dim readCount As Integer = serialPort1.Read(_frameBuffer, BinaryResourceReader.ReadInt32(216), _frameLength)      '----读取一帧
                 ' A reply can arrive in several pieces: read on until the whole frame is in.
@@ -33,39 +33,39 @@ Partial Public NotInheritable Class ImageViewerForm
                 Loop
 
                 ' The header and trailer bytes are checked at positions counted from
-                ' _alarmCounter, which equals _frameLength here. The last check compares against
-                ' _command, so a reply to a different request is rejected.
-                If _frameBuffer(BinaryResourceReader.ReadInt32(220)) = BinaryResourceReader.ReadInt32(224) And _frameBuffer(BinaryResourceReader.ReadInt32(228)) = BinaryResourceReader.ReadInt32(232) And _frameBuffer(_alarmCounter - BinaryResourceReader.ReadInt32(236)) = BinaryResourceReader.ReadInt32(240) _
-                And _frameBuffer(_alarmCounter - BinaryResourceReader.ReadInt32(244)) = BinaryResourceReader.ReadInt32(248) And _frameBuffer(_alarmCounter - BinaryResourceReader.ReadInt32(252)) = _command Then            '----帧头检测
+                ' _expectedFrameLength, which equals _frameLength here. The last check compares against
+                ' _gridSide, so a reply to a different request is rejected.
+                If _frameBuffer(BinaryResourceReader.ReadInt32(220)) = BinaryResourceReader.ReadInt32(224) And _frameBuffer(BinaryResourceReader.ReadInt32(228)) = BinaryResourceReader.ReadInt32(232) And _frameBuffer(_expectedFrameLength - BinaryResourceReader.ReadInt32(236)) = BinaryResourceReader.ReadInt32(240) _
+                And _frameBuffer(_expectedFrameLength - BinaryResourceReader.ReadInt32(244)) = BinaryResourceReader.ReadInt32(248) And _frameBuffer(_expectedFrameLength - BinaryResourceReader.ReadInt32(252)) = _gridSide Then            '----帧头检测
 
                     Dim row As UShort
                     Dim highPart As Short, lowPart As Short
-                    Dim lastRow As UShort = CUShort(_frameIndex)
+                    Dim lastRow As UShort = CUShort(_lastPixel)
 
                     ' Each value is built from two bytes, the high one shifted and then added.
-                    ' _pointsX needs at least _frameIndex + 1 elements.
+                    ' _readings needs at least _lastPixel + 1 elements.
                     For row = CUShort(BinaryResourceReader.ReadInt32(256)) To lastRow Step CUShort(BinaryResourceReader.ReadInt32(280))
                         highPart = _frameBuffer(BinaryResourceReader.ReadInt32(260) * row + BinaryResourceReader.ReadInt32(264))
                         lowPart = _frameBuffer(BinaryResourceReader.ReadInt32(268) * row + BinaryResourceReader.ReadInt32(272))
                         highPart = highPart << BinaryResourceReader.ReadInt32(276)
-                        _pointsX(row) = highPart + lowPart
+                        _readings(row) = highPart + lowPart
                     Next
-                    ' The sort works on the copy, so _pointsX keeps its row order for drawing.
-                    Array.Copy(_pointsX, _pointsY, _frameIndex + BinaryResourceReader.ReadInt32(284))                    '----------拷贝给修复矩阵准备用
-                    Array.Sort(_pointsY)                                                       '----------排序用于去除噪声
+                    ' The sort works on the copy, so _readings keeps its row order for drawing.
+                    Array.Copy(_readings, _sortedReadings, _lastPixel + BinaryResourceReader.ReadInt32(284))                    '----------拷贝给修复矩阵准备用
+                    Array.Sort(_sortedReadings)                                                       '----------排序用于去除噪声
                     highPart = CShort(BinaryResourceReader.ReadInt32(288))
                     lowPart = CShort(BinaryResourceReader.ReadInt32(292))
                     UpdateHistory()
-                    If _hasPendingChange Then
+                    If _firEnabled Then
                         EncodeSamples()
                     End If
-                    If _isComConnected Then
+                    If _iirEnabled Then
                         SmoothSamples()
                     End If
-                    ' _frameWidth holds the frame maximum and _frameHeight the minimum. Both are
+                    ' _frameMax holds the frame maximum and _frameHeight the minimum. Both are
                     ' taken after the history, encode and smoothing steps.
-                    _frameWidth = CSng(Linq.Enumerable.Max(_pointsX) / BinaryResourceReader.ReadDouble(296))
-                    _frameHeight = CSng(Linq.Enumerable.Min(_pointsX) / BinaryResourceReader.ReadDouble(304))
+                    _frameMax = CSng(Linq.Enumerable.Max(_readings) / BinaryResourceReader.ReadDouble(296))
+                    _frameHeight = CSng(Linq.Enumerable.Min(_readings) / BinaryResourceReader.ReadDouble(304))
                     _hasFrame = BinaryResourceReader.ReadInt32(312) <> 0
                     row = CUShort(BinaryResourceReader.ReadInt32(316))
                 Else
@@ -73,28 +73,28 @@ Partial Public NotInheritable Class ImageViewerForm
                 End If
                 If _hasFrame Then
                     DrawOverlay()
-                    If _autoCalibrate Then
-                        ' _videoWriter must already be open whenever _autoCalibrate is set.
+                    If _isRecording Then
+                        ' _videoWriter must already be open whenever _isRecording is set.
                         _videoWriter.Write(_frame)
                     End If
                     ProcessFrame()
                     WriteLogEntry2()
-                    lbPixelMax.Text = Format(_frameWidth, StringResourceReader.ReadString(571))
+                    lbPixelMax.Text = Format(_frameMax, StringResourceReader.ReadString(571))
                     lbPixelMin.Text = Format(_frameHeight, StringResourceReader.ReadString(571))
                 End If
             Else
                 serialPort1.DiscardInBuffer()
             End If
         End If
-        If serialPort1.IsOpen AndAlso _closeMode = BinaryResourceReader.ReadInt32(324) Then
+        If serialPort1.IsOpen AndAlso _requestMode = BinaryResourceReader.ReadInt32(324) Then
             _hasFrame = BinaryResourceReader.ReadInt32(328) <> 0
 
             ' The Return stops a second request from being sent in the same call.
-            If _command = BinaryResourceReader.ReadInt32(332) Then
+            If _gridSide = BinaryResourceReader.ReadInt32(332) Then
                 SendPacket(CUShort(BinaryResourceReader.ReadInt32(336)))
                 Return
             End If
-            If _command = BinaryResourceReader.ReadInt32(340) Then
+            If _gridSide = BinaryResourceReader.ReadInt32(340) Then
                 SendPacket(CUShort(BinaryResourceReader.ReadInt32(344)))
             End If
         End If
@@ -103,22 +103,22 @@ Partial Public NotInheritable Class ImageViewerForm
     Private Sub OnLeftValueChanged(ByVal a As Object, ByVal b As EventArgs)
         ' The lower limit is widened by the hysteresis. For example, limit 20 and hysteresis 2
         ' scale 18. CShort throws if the scaled value leaves the Short range.
-        _gainValue = CShort((numericUpDownAlarmLowerlimit.Value - numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(348))))
+        _lowAlarmLevel = CShort((numericUpDownAlarmLowerlimit.Value - numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(348))))
     End Sub
 
     Private Sub OnTopValueChanged(ByVal a As Object, ByVal b As EventArgs)
-        _highThreshold = CShort((numericUpDownAlamUpperlimit.Value + numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(352))))
+        _highAlarmLevel = CShort((numericUpDownAlamUpperlimit.Value + numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(352))))
     End Sub
 
     Private Sub OnOffsetsChanged(ByVal a As Object, ByVal b As EventArgs)
         ' The hysteresis moves both thresholds, so both are recomputed here.
-        _gainValue = CShort((numericUpDownAlarmLowerlimit.Value - numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(356))))
-        _highThreshold = CShort((numericUpDownAlamUpperlimit.Value + numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(360))))
+        _lowAlarmLevel = CShort((numericUpDownAlarmLowerlimit.Value - numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(356))))
+        _highAlarmLevel = CShort((numericUpDownAlamUpperlimit.Value + numericUpDownHysteresis.Value) * New Decimal(CLng(BinaryResourceReader.ReadInt32(360))))
     End Sub
 
     Private Sub OnFormLoad2(ByVal a As Object, ByVal b As EventArgs)
         If Not checkBoxAlarmSoundOff.Enabled Then
-            _alarmState = CByte(BinaryResourceReader.ReadInt32(364))
+            _alarmSounding = CByte(BinaryResourceReader.ReadInt32(364))
         End If
     End Sub
 End Class

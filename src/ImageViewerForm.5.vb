@@ -12,7 +12,7 @@ Partial Public NotInheritable Class ImageViewerForm
         ' Reads the form's current button state rather than e.Button.
         If MouseButtons = Windows.Forms.MouseButtons.Left Then
 
-            If _drawOverlay Then
+            If _isDragging Then
                 ' When the cursor is left of the anchor, the cursor sets the left edge in B and
                 ' the anchor sets the right edge in C, so the width stays positive whichever way
                 ' the user drags.
@@ -21,57 +21,57 @@ Partial Public NotInheritable Class ImageViewerForm
                     ' Past this bound, fixed values read from the resource replace the cursor
                     ' position.
                     If e.Location.X < BinaryResourceReader.ReadInt32(1968) Then
-                        _anchorPointB.X = BinaryResourceReader.ReadInt32(1972)
-                        ' _widths and _heights must be allocated before a drag starts.
-                        _widths(BinaryResourceReader.ReadInt32(1976)) = BinaryResourceReader.ReadInt32(1980)
+                        _selectionTopLeft.X = BinaryResourceReader.ReadInt32(1972)
+                        ' _endX and _endY must be allocated before a drag starts.
+                        _endX(BinaryResourceReader.ReadInt32(1976)) = BinaryResourceReader.ReadInt32(1980)
                     Else
-                        _anchorPointB.X = e.Location.X
-                        _widths(BinaryResourceReader.ReadInt32(1984)) = e.Location.X
+                        _selectionTopLeft.X = e.Location.X
+                        _endX(BinaryResourceReader.ReadInt32(1984)) = e.Location.X
                     End If
 
-                    _anchorPointC.X = _anchorPoint.X
+                    _selectionBottomRight.X = _anchorPoint.X
 
                 Else
                     If e.Location.X > BinaryResourceReader.ReadInt32(1988) Then
-                        _anchorPointC.X = BinaryResourceReader.ReadInt32(1992)
-                        _widths(BinaryResourceReader.ReadInt32(1996)) = BinaryResourceReader.ReadInt32(2000)
+                        _selectionBottomRight.X = BinaryResourceReader.ReadInt32(1992)
+                        _endX(BinaryResourceReader.ReadInt32(1996)) = BinaryResourceReader.ReadInt32(2000)
                     Else
-                        _anchorPointC.X = e.Location.X
-                        _widths(BinaryResourceReader.ReadInt32(2004)) = e.Location.X
+                        _selectionBottomRight.X = e.Location.X
+                        _endX(BinaryResourceReader.ReadInt32(2004)) = e.Location.X
                     End If
 
-                    _anchorPointB.X = _anchorPoint.X
+                    _selectionTopLeft.X = _anchorPoint.X
                 End If
 
                 If e.Location.Y < _anchorPoint.Y Then
 
                     If e.Location.Y < BinaryResourceReader.ReadInt32(2008) Then
-                        _anchorPointB.Y = BinaryResourceReader.ReadInt32(2012)
-                        _heights(BinaryResourceReader.ReadInt32(2016)) = BinaryResourceReader.ReadInt32(2020)
+                        _selectionTopLeft.Y = BinaryResourceReader.ReadInt32(2012)
+                        _endY(BinaryResourceReader.ReadInt32(2016)) = BinaryResourceReader.ReadInt32(2020)
                     Else
-                        _anchorPointB.Y = e.Location.Y
-                        _heights(BinaryResourceReader.ReadInt32(2024)) = e.Location.Y
+                        _selectionTopLeft.Y = e.Location.Y
+                        _endY(BinaryResourceReader.ReadInt32(2024)) = e.Location.Y
                     End If
 
-                    _anchorPointC.Y = _anchorPoint.Y
+                    _selectionBottomRight.Y = _anchorPoint.Y
                 Else
                     If e.Location.Y > BinaryResourceReader.ReadInt32(2028) Then
-                        _anchorPointC.Y = BinaryResourceReader.ReadInt32(2032)
-                        _heights(BinaryResourceReader.ReadInt32(2036)) = BinaryResourceReader.ReadInt32(2040)
+                        _selectionBottomRight.Y = BinaryResourceReader.ReadInt32(2032)
+                        _endY(BinaryResourceReader.ReadInt32(2036)) = BinaryResourceReader.ReadInt32(2040)
                     Else
-                        _anchorPointC.Y = e.Location.Y
-                        _heights(BinaryResourceReader.ReadInt32(2044)) = e.Location.Y
+                        _selectionBottomRight.Y = e.Location.Y
+                        _endY(BinaryResourceReader.ReadInt32(2044)) = e.Location.Y
                     End If
 
-                    _anchorPointB.Y = _anchorPoint.Y
+                    _selectionTopLeft.Y = _anchorPoint.Y
                 End If
 
                 ' For example, anchor (50,40) and cursor (20,70) give X=20, Y=40, Width=30,
                 ' Height=30.
-                _selection.X = _anchorPointB.X
-                _selection.Y = _anchorPointB.Y
-                _selection.Width = _anchorPointC.X - _anchorPointB.X
-                _selection.Height = _anchorPointC.Y - _anchorPointB.Y
+                _selection.X = _selectionTopLeft.X
+                _selection.Y = _selectionTopLeft.Y
+                _selection.Width = _selectionBottomRight.X - _selectionTopLeft.X
+                _selection.Height = _selectionBottomRight.Y - _selectionTopLeft.Y
             End If
         End If
     End Sub

@@ -12,55 +12,55 @@ Partial Public NotInheritable Class ImageViewerForm
     Private Sub HandleMouseMove2(a As Object, b As MouseEventArgs)
 
         ' Recomputed on each move, so any value set elsewhere is overwritten here.
-        _drawOverlay = BinaryResourceReader.ReadInt32(2048) <> 0
+        _isDragging = BinaryResourceReader.ReadInt32(2048) <> 0
 
         If MouseButtonReader.Invoke(b) = BinaryResourceReader.ReadInt32(2052) Then
 
             If radioButtonArea.Checked Then
 
-                ' When the pointer is below the anchor, the anchor becomes _anchorPointC and
-                ' the pointer becomes _anchorPointB, floored at a stored limit. Otherwise the
+                ' When the pointer is below the anchor, the anchor becomes _selectionBottomRight and
+                ' the pointer becomes _selectionTopLeft, floored at a stored limit. Otherwise the
                 ' roles swap, so dragging works in both directions.
                 If b.X < _anchorPoint.X Then
                     If b.X < BinaryResourceReader.ReadInt32(2056) Then
-                        _anchorPointB.X = BinaryResourceReader.ReadInt32(2060)
-                        _widths(BinaryResourceReader.ReadInt32(2064)) = BinaryResourceReader.ReadInt32(2068)
+                        _selectionTopLeft.X = BinaryResourceReader.ReadInt32(2060)
+                        _endX(BinaryResourceReader.ReadInt32(2064)) = BinaryResourceReader.ReadInt32(2068)
                     Else
-                        _anchorPointB.X = b.X
-                        _widths(BinaryResourceReader.ReadInt32(2072)) = b.X
+                        _selectionTopLeft.X = b.X
+                        _endX(BinaryResourceReader.ReadInt32(2072)) = b.X
                     End If
-                    _anchorPointC.X = _anchorPoint.X
+                    _selectionBottomRight.X = _anchorPoint.X
                 Else
                     If b.X > BinaryResourceReader.ReadInt32(2076) Then
-                        _anchorPointC.X = BinaryResourceReader.ReadInt32(2080)
-                        _widths(BinaryResourceReader.ReadInt32(2084)) = BinaryResourceReader.ReadInt32(2088)
+                        _selectionBottomRight.X = BinaryResourceReader.ReadInt32(2080)
+                        _endX(BinaryResourceReader.ReadInt32(2084)) = BinaryResourceReader.ReadInt32(2088)
                     Else
-                        _anchorPointC.X = b.X
-                        _widths(BinaryResourceReader.ReadInt32(2092)) = b.X
+                        _selectionBottomRight.X = b.X
+                        _endX(BinaryResourceReader.ReadInt32(2092)) = b.X
                     End If
-                    _anchorPointB.X = _anchorPoint.X
+                    _selectionTopLeft.X = _anchorPoint.X
                 End If
 
                 ' Same edge logic as above for the second axis, with its own limits and the
-                ' _heights array.
+                ' _endY array.
                 If b.Y < _anchorPoint.Y Then
                     If b.Y < BinaryResourceReader.ReadInt32(2096) Then
-                        _anchorPointB.Y = BinaryResourceReader.ReadInt32(2100)
-                        _heights(BinaryResourceReader.ReadInt32(2104)) = BinaryResourceReader.ReadInt32(2108)
+                        _selectionTopLeft.Y = BinaryResourceReader.ReadInt32(2100)
+                        _endY(BinaryResourceReader.ReadInt32(2104)) = BinaryResourceReader.ReadInt32(2108)
                     Else
-                        _anchorPointB.Y = b.Y
-                        _heights(BinaryResourceReader.ReadInt32(2112)) = b.Y
+                        _selectionTopLeft.Y = b.Y
+                        _endY(BinaryResourceReader.ReadInt32(2112)) = b.Y
                     End If
-                    _anchorPointC.Y = _anchorPoint.Y
+                    _selectionBottomRight.Y = _anchorPoint.Y
                 Else
                     If b.Y > BinaryResourceReader.ReadInt32(2116) Then
-                        _anchorPointC.Y = BinaryResourceReader.ReadInt32(2120)
-                        _heights(BinaryResourceReader.ReadInt32(2124)) = BinaryResourceReader.ReadInt32(2128)
+                        _selectionBottomRight.Y = BinaryResourceReader.ReadInt32(2120)
+                        _endY(BinaryResourceReader.ReadInt32(2124)) = BinaryResourceReader.ReadInt32(2128)
                     Else
-                        _anchorPointC.Y = b.Y
-                        _heights(BinaryResourceReader.ReadInt32(2132)) = b.Y
+                        _selectionBottomRight.Y = b.Y
+                        _endY(BinaryResourceReader.ReadInt32(2132)) = b.Y
                     End If
-                    _anchorPointB.Y = _anchorPoint.Y
+                    _selectionTopLeft.Y = _anchorPoint.Y
                 End If
 
                 ' Applied only after both axes are updated, so clamping sees the final anchor
@@ -73,13 +73,13 @@ Partial Public NotInheritable Class ImageViewerForm
                     textParts(BinaryResourceReader.ReadInt32(2140)) = StringResourceReader.ReadString(773)
                     ' Backslash is integer division, so fractions drop. For example 137 \ 4
                     ' gives 34.
-                    textParts(BinaryResourceReader.ReadInt32(2144)) = Convert.ToString(Strings.Format(_xCoords(BinaryResourceReader.ReadInt32(2148)) \ _scale, StringResourceReader.ReadString(784)))
+                    textParts(BinaryResourceReader.ReadInt32(2144)) = Convert.ToString(Strings.Format(_startX(BinaryResourceReader.ReadInt32(2148)) \ _scale, StringResourceReader.ReadString(784)))
                     textParts(BinaryResourceReader.ReadInt32(2152)) = StringResourceReader.ReadString(789)
-                    textParts(BinaryResourceReader.ReadInt32(2156)) = Convert.ToString(Strings.Format(_yCoords(BinaryResourceReader.ReadInt32(2160)) \ _scale, StringResourceReader.ReadString(784)))
+                    textParts(BinaryResourceReader.ReadInt32(2156)) = Convert.ToString(Strings.Format(_startY(BinaryResourceReader.ReadInt32(2160)) \ _scale, StringResourceReader.ReadString(784)))
                     textParts(BinaryResourceReader.ReadInt32(2164)) = StringResourceReader.ReadString(798)
-                    textParts(BinaryResourceReader.ReadInt32(2168)) = Convert.ToString(Strings.Format(_widths(BinaryResourceReader.ReadInt32(2172)) \ _scale, StringResourceReader.ReadString(784)))
+                    textParts(BinaryResourceReader.ReadInt32(2168)) = Convert.ToString(Strings.Format(_endX(BinaryResourceReader.ReadInt32(2172)) \ _scale, StringResourceReader.ReadString(784)))
                     textParts(BinaryResourceReader.ReadInt32(2176)) = StringResourceReader.ReadString(789)
-                    textParts(BinaryResourceReader.ReadInt32(2180)) = Convert.ToString(Strings.Format(_heights(BinaryResourceReader.ReadInt32(2184)) \ _scale, StringResourceReader.ReadString(784)))
+                    textParts(BinaryResourceReader.ReadInt32(2180)) = Convert.ToString(Strings.Format(_endY(BinaryResourceReader.ReadInt32(2184)) \ _scale, StringResourceReader.ReadString(784)))
                     textParts(BinaryResourceReader.ReadInt32(2188)) = StringResourceReader.ReadString(815)
                     textLabel.Text = String.Concat(textParts)
                 ElseIf radioButtonMirror.Checked Then
@@ -87,15 +87,15 @@ Partial Public NotInheritable Class ImageViewerForm
                     Dim textParts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(2192))
                     textParts(BinaryResourceReader.ReadInt32(2196)) = StringResourceReader.ReadString(773)
                     ' Integer division binds tighter than subtraction, so only the array value
-                    ' is divided before being subtracted from _command and the stored
+                    ' is divided before being subtracted from _gridSide and the stored
                     ' constant.
-                    textParts(BinaryResourceReader.ReadInt32(2200)) = Convert.ToString(Strings.Format(_command - BinaryResourceReader.ReadInt32(2204) - _xCoords(BinaryResourceReader.ReadInt32(2208)) \ _scale, StringResourceReader.ReadString(784)))
+                    textParts(BinaryResourceReader.ReadInt32(2200)) = Convert.ToString(Strings.Format(_gridSide - BinaryResourceReader.ReadInt32(2204) - _startX(BinaryResourceReader.ReadInt32(2208)) \ _scale, StringResourceReader.ReadString(784)))
                     textParts(BinaryResourceReader.ReadInt32(2212)) = StringResourceReader.ReadString(789)
-                    textParts(BinaryResourceReader.ReadInt32(2216)) = Convert.ToString(Strings.Format(_yCoords(BinaryResourceReader.ReadInt32(2220)) \ _scale, StringResourceReader.ReadString(784)))
+                    textParts(BinaryResourceReader.ReadInt32(2216)) = Convert.ToString(Strings.Format(_startY(BinaryResourceReader.ReadInt32(2220)) \ _scale, StringResourceReader.ReadString(784)))
                     textParts(BinaryResourceReader.ReadInt32(2224)) = StringResourceReader.ReadString(798)
-                    textParts(BinaryResourceReader.ReadInt32(2228)) = Convert.ToString(Strings.Format(_command - BinaryResourceReader.ReadInt32(2232) - _widths(BinaryResourceReader.ReadInt32(2236)) \ _scale, StringResourceReader.ReadString(784)))
+                    textParts(BinaryResourceReader.ReadInt32(2228)) = Convert.ToString(Strings.Format(_gridSide - BinaryResourceReader.ReadInt32(2232) - _endX(BinaryResourceReader.ReadInt32(2236)) \ _scale, StringResourceReader.ReadString(784)))
                     textParts(BinaryResourceReader.ReadInt32(2240)) = StringResourceReader.ReadString(789)
-                    textParts(BinaryResourceReader.ReadInt32(2244)) = Convert.ToString(Strings.Format(_heights(BinaryResourceReader.ReadInt32(2248)) \ _scale, StringResourceReader.ReadString(784)))
+                    textParts(BinaryResourceReader.ReadInt32(2244)) = Convert.ToString(Strings.Format(_endY(BinaryResourceReader.ReadInt32(2248)) \ _scale, StringResourceReader.ReadString(784)))
                     textParts(BinaryResourceReader.ReadInt32(2252)) = StringResourceReader.ReadString(815)
                     textLabel.Text = String.Concat(textParts)
                 End If
@@ -103,9 +103,9 @@ Partial Public NotInheritable Class ImageViewerForm
                 ' Both sides are always evaluated because this is And, not AndAlso. When both
                 ' extents stay under their thresholds, the selection is replaced by a stored
                 ' fixed size at the start coordinates.
-                If Math.Abs(_xCoords(BinaryResourceReader.ReadInt32(2256)) - _widths(BinaryResourceReader.ReadInt32(2260))) < BinaryResourceReader.ReadInt32(2264) And Math.Abs(_yCoords(BinaryResourceReader.ReadInt32(2268)) - _heights(BinaryResourceReader.ReadInt32(2272))) < BinaryResourceReader.ReadInt32(2276) Then
-                    _selection.X = _xCoords(BinaryResourceReader.ReadInt32(2280))
-                    _selection.Y = _yCoords(BinaryResourceReader.ReadInt32(2284))
+                If Math.Abs(_startX(BinaryResourceReader.ReadInt32(2256)) - _endX(BinaryResourceReader.ReadInt32(2260))) < BinaryResourceReader.ReadInt32(2264) And Math.Abs(_startY(BinaryResourceReader.ReadInt32(2268)) - _endY(BinaryResourceReader.ReadInt32(2272))) < BinaryResourceReader.ReadInt32(2276) Then
+                    _selection.X = _startX(BinaryResourceReader.ReadInt32(2280))
+                    _selection.Y = _startY(BinaryResourceReader.ReadInt32(2284))
                     _selection.Width = BinaryResourceReader.ReadInt32(2288)
                     _selection.Height = BinaryResourceReader.ReadInt32(2292)
                 End If
@@ -127,18 +127,18 @@ Partial Public NotInheritable Class ImageViewerForm
     Private Sub HandleStartClick(a As Object, b As EventArgs)
         If serialPort1.IsOpen Then
             ' A non-zero mode blocks a second start while one is already running.
-            If _closeMode = 0 Then
-                _closeMode = CByte(BinaryResourceReader.ReadInt32(2296))
+            If _requestMode = 0 Then
+                _requestMode = CByte(BinaryResourceReader.ReadInt32(2296))
                 checkBoxRec.Enabled = BinaryResourceReader.ReadInt32(2300) <> 0
                 btInc.Enabled = BinaryResourceReader.ReadInt32(2304) <> 0
                 btDec.Enabled = BinaryResourceReader.ReadInt32(2308) <> 0
                 radioButton8by8.Enabled = BinaryResourceReader.ReadInt32(2312) <> 0
                 radioButton16by16.Enabled = BinaryResourceReader.ReadInt32(2316) <> 0
-                ' When _command matches neither value, no packet is sent, but the timer below
+                ' When _gridSide matches neither value, no packet is sent, but the timer below
                 ' still starts.
-                If _command = BinaryResourceReader.ReadInt32(2320) Then
+                If _gridSide = BinaryResourceReader.ReadInt32(2320) Then
                     SendPacket(CUShort(BinaryResourceReader.ReadInt32(2324)))
-                ElseIf _command = BinaryResourceReader.ReadInt32(2328) Then
+                ElseIf _gridSide = BinaryResourceReader.ReadInt32(2328) Then
                     SendPacket(CUShort(BinaryResourceReader.ReadInt32(2332)))
                 End If
                 ' The packet goes out before the timer starts, and _lowerLimit is passed for
@@ -158,18 +158,18 @@ Partial Public NotInheritable Class ImageViewerForm
         SelfInstanceHolder104.Invoke(_captureTimer, BinaryResourceReader.ReadInt32(2336), BinaryResourceReader.ReadInt32(2340))
 
         ' This is a one-way transition: once moved to the second state, this branch does not
-        ' fire again until something resets _alarmState.
-        If _alarmState = BinaryResourceReader.ReadInt32(2344) Then
-            _alarmState = CByte(BinaryResourceReader.ReadInt32(2348))
+        ' fire again until something resets _alarmSounding.
+        If _alarmSounding = BinaryResourceReader.ReadInt32(2344) Then
+            _alarmSounding = CByte(BinaryResourceReader.ReadInt32(2348))
             Call New Media.SoundPlayer(ResourceHolder.Resource).Play()
         End If
-        If _closeMode = BinaryResourceReader.ReadInt32(2352) Then
-            _closeMode = CByte(BinaryResourceReader.ReadInt32(2356))
+        If _requestMode = BinaryResourceReader.ReadInt32(2352) Then
+            _requestMode = CByte(BinaryResourceReader.ReadInt32(2356))
         End If
 
         ' Acts only when the control is already enabled. The same control is set again at the
         ' end of this method.
-        If _autoCalibrate Then
+        If _isRecording Then
             If checkBoxRec.Checked Then
                 checkBoxRec.Checked = BinaryResourceReader.ReadInt32(2360) <> 0
             End If

@@ -12,12 +12,12 @@ Partial Public NotInheritable Class ImageViewerForm
         If _lowerLimit < BinaryResourceReader.ReadInt32(2384) Then
             _lowerLimit += BinaryResourceReader.ReadInt32(2388)
         End If
-        ' _minArea is derived from the limit after it has been stepped. \ truncates, so a limit
+        ' _framesPerSecond is derived from the limit after it has been stepped. \ truncates, so a limit
         ' larger than the numerator gives zero, and the fallback below replaces it. A limit of
         ' zero would throw.
-        _minArea = BinaryResourceReader.ReadInt32(2392) \ _lowerLimit
-        If _minArea = 0 Then
-            _minArea = BinaryResourceReader.ReadInt32(2396)
+        _framesPerSecond = BinaryResourceReader.ReadInt32(2392) \ _lowerLimit
+        If _framesPerSecond = 0 Then
+            _framesPerSecond = BinaryResourceReader.ReadInt32(2396)
         End If
 
         lbInterval.Text = Convert.ToString(Strings.Format(_lowerLimit, StringResourceReader.ReadString(883)))
@@ -29,9 +29,9 @@ Partial Public NotInheritable Class ImageViewerForm
         If _lowerLimit > BinaryResourceReader.ReadInt32(2400) Then
             _lowerLimit -= BinaryResourceReader.ReadInt32(2404)
         End If
-        _minArea = BinaryResourceReader.ReadInt32(2408) \ _lowerLimit
-        If _minArea = 0 Then
-            _minArea = BinaryResourceReader.ReadInt32(2412)
+        _framesPerSecond = BinaryResourceReader.ReadInt32(2408) \ _lowerLimit
+        If _framesPerSecond = 0 Then
+            _framesPerSecond = BinaryResourceReader.ReadInt32(2412)
         End If
 
         lbInterval.Text = Convert.ToString(Strings.Format(_lowerLimit, StringResourceReader.ReadString(883)))
@@ -42,15 +42,15 @@ Partial Public NotInheritable Class ImageViewerForm
         Dim remainder As Int32
 
         For index As Integer = BinaryResourceReader.ReadInt32(2416) To BinaryResourceReader.ReadInt32(2428) Step BinaryResourceReader.ReadInt32(2424)
-            ' A _command of zero throws DivideByZeroException here, as it does in
+            ' A _gridSide of zero throws DivideByZeroException here, as it does in
             ' ComputeScaledValue.
-            quotient = _markerIds(index) \ _command
-            remainder = _markerIds(index) Mod _command
+            quotient = _markerIds(index) \ _gridSide
+            remainder = _markerIds(index) Mod _gridSide
 
-            ' Each id keeps its quotient by _command and has its remainder r replaced with
-            ' _command minus the offset minus r. The rewrite happens on every call, so the ids
+            ' Each id keeps its quotient by _gridSide and has its remainder r replaced with
+            ' _gridSide minus the offset minus r. The rewrite happens on every call, so the ids
             ' change each time this handler runs.
-            _markerIds(index) = _command - BinaryResourceReader.ReadInt32(2420) - remainder + (quotient * _command)
+            _markerIds(index) = _gridSide - BinaryResourceReader.ReadInt32(2420) - remainder + (quotient * _gridSide)
         Next
 
         quotient = BinaryResourceReader.ReadInt32(2432)
@@ -62,13 +62,13 @@ Partial Public NotInheritable Class ImageViewerForm
             Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(2440))
             parts(BinaryResourceReader.ReadInt32(2444)) = StringResourceReader.ReadString(773)
             ' Integer division by _scale truncates, so 7 \ 2 shows 3. A _scale of zero throws.
-            parts(BinaryResourceReader.ReadInt32(2448)) = Convert.ToString(Strings.Format(_xCoords(BinaryResourceReader.ReadInt32(2452)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2448)) = Convert.ToString(Strings.Format(_startX(BinaryResourceReader.ReadInt32(2452)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2456)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(2460)) = Convert.ToString(Strings.Format(_yCoords(BinaryResourceReader.ReadInt32(2464)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2460)) = Convert.ToString(Strings.Format(_startY(BinaryResourceReader.ReadInt32(2464)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2468)) = StringResourceReader.ReadString(798)
-            parts(BinaryResourceReader.ReadInt32(2472)) = Convert.ToString(Strings.Format(_widths(BinaryResourceReader.ReadInt32(2476)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2472)) = Convert.ToString(Strings.Format(_endX(BinaryResourceReader.ReadInt32(2476)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2480)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(2484)) = Convert.ToString(Strings.Format(_heights(BinaryResourceReader.ReadInt32(2488)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2484)) = Convert.ToString(Strings.Format(_endY(BinaryResourceReader.ReadInt32(2488)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2492)) = StringResourceReader.ReadString(815)
 
             targetLabel.Text = String.Concat(parts)
@@ -77,13 +77,13 @@ Partial Public NotInheritable Class ImageViewerForm
             Dim targetLabel As Label = LabelLocator.Invoke(Me)
             Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(2496))
             parts(BinaryResourceReader.ReadInt32(2500)) = StringResourceReader.ReadString(773)
-            parts(BinaryResourceReader.ReadInt32(2504)) = Convert.ToString(Strings.Format(_command - BinaryResourceReader.ReadInt32(2508) - _xCoords(BinaryResourceReader.ReadInt32(2512)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2504)) = Convert.ToString(Strings.Format(_gridSide - BinaryResourceReader.ReadInt32(2508) - _startX(BinaryResourceReader.ReadInt32(2512)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2516)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(2520)) = Convert.ToString(Strings.Format(_yCoords(BinaryResourceReader.ReadInt32(2524)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2520)) = Convert.ToString(Strings.Format(_startY(BinaryResourceReader.ReadInt32(2524)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2528)) = StringResourceReader.ReadString(798)
-            parts(BinaryResourceReader.ReadInt32(2532)) = Convert.ToString(Strings.Format(_command - BinaryResourceReader.ReadInt32(2536) - _widths(BinaryResourceReader.ReadInt32(2540)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2532)) = Convert.ToString(Strings.Format(_gridSide - BinaryResourceReader.ReadInt32(2536) - _endX(BinaryResourceReader.ReadInt32(2540)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2544)) = StringResourceReader.ReadString(789)
-            parts(BinaryResourceReader.ReadInt32(2548)) = Convert.ToString(Strings.Format(_heights(BinaryResourceReader.ReadInt32(2552)) \ _scale, StringResourceReader.ReadString(784)))
+            parts(BinaryResourceReader.ReadInt32(2548)) = Convert.ToString(Strings.Format(_endY(BinaryResourceReader.ReadInt32(2552)) \ _scale, StringResourceReader.ReadString(784)))
             parts(BinaryResourceReader.ReadInt32(2556)) = StringResourceReader.ReadString(815)
 
             targetLabel.Text = String.Concat(parts)
@@ -95,9 +95,9 @@ Partial Public NotInheritable Class ImageViewerForm
             ' Resetting FilterBank.Length restarts the warm-up in EncodeSamples, so filtered
             ' output is held back again until the length grows past its threshold.
             FilterBank.Length = BinaryResourceReader.ReadInt32(2560)
-            _hasPendingChange = BinaryResourceReader.ReadInt32(2564)
+            _firEnabled = BinaryResourceReader.ReadInt32(2564)
         Else
-            _hasPendingChange = BinaryResourceReader.ReadInt32(2568)
+            _firEnabled = BinaryResourceReader.ReadInt32(2568)
         End If
     End Sub
 
@@ -106,7 +106,7 @@ Partial Public NotInheritable Class ImageViewerForm
 #Region " RECORDING "
 
     Private Overloads Sub OnFormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs)
-        If _flipHorizontal Then
+        If _logFileOpen Then
             Try
                 ' Failures while ending the log are swallowed so that closing can continue.
                 InstanceHolder40.Invoke(_logWriter)
@@ -123,7 +123,7 @@ Partial Public NotInheritable Class ImageViewerForm
     End Sub
 
     Private Overloads Sub OnFormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
-        If _isBuffered Then
+        If _auditFileOpen Then
             Try
                 ' This writer is ended before the dialog is shown, whatever answer the user gives.
                 InstanceHolder40.Invoke(_auditWriter)
@@ -131,7 +131,7 @@ Partial Public NotInheritable Class ImageViewerForm
             End Try
         End If
 
-        If _closeMode = BinaryResourceReader.ReadInt32(2572) Then
+        If _requestMode = BinaryResourceReader.ReadInt32(2572) Then
             Dim result As DialogResult = InstanceHolder46.Call(StringResourceReader.ReadString(892), StringResourceReader.ReadString(1186), BinaryResourceReader.ReadInt32(2576))
             If result = BinaryResourceReader.ReadInt32(2580) Then
                 Dim timerChanged As Boolean
@@ -143,7 +143,7 @@ Partial Public NotInheritable Class ImageViewerForm
             End If
             result = BinaryResourceReader.ReadInt32(2608)
 
-            If _autoCalibrate Then
+            If _isRecording Then
                 If checkBoxRec.Checked Then
                     checkBoxRec.Checked = BinaryResourceReader.ReadInt32(2612)
                 End If
@@ -164,10 +164,10 @@ Partial Public NotInheritable Class ImageViewerForm
         ' These releases run after the dialog unless it kept the window open. Any code that still
         ' draws from these frames must stop before this point.
         If Not e.Cancel Then
-            _colorFrame2.Dispose()
-            _edgeFrame.Dispose()
-            _currentFrame.Dispose()
-            _colorFrame.Dispose()
+            _heatBarLevels.Dispose()
+            _levels8.Dispose()
+            _levels16.Dispose()
+            _heatBar.Dispose()
             _frame.Dispose()
         End If
     End Sub
@@ -175,7 +175,7 @@ Partial Public NotInheritable Class ImageViewerForm
     Private Function ComputeScaledValue() As Object
         ' The UShort is widened and divided as an Integer, and the truncated quotient is returned
         ' boxed as Object.
-        Return _maxPixel \ _command
+        Return _imageSize \ _gridSide
     End Function
 
 #End Region
@@ -189,14 +189,14 @@ Partial Public NotInheritable Class ImageViewerForm
             SignalFilter.SampleCount += BinaryResourceReader.ReadInt32(2656)
         End If
 
-        ' The loop includes _frameIndex, so _pointsX must have an element at that index.
-        For index As Integer = BinaryResourceReader.ReadInt32(2660) To _frameIndex Step BinaryResourceReader.ReadInt32(2668)
+        ' The loop includes _lastPixel, so _readings must have an element at that index.
+        For index As Integer = BinaryResourceReader.ReadInt32(2660) To _lastPixel Step BinaryResourceReader.ReadInt32(2668)
             ' Until SampleCount passes the threshold, each sample still goes through FilterSample,
-            ' but _pointsX keeps its raw value.
+            ' but _readings keeps its raw value.
             If SignalFilter.SampleCount > BinaryResourceReader.ReadInt32(2664) Then
-                _pointsX(index) = SignalFilter.FilterSample(_pointsX(index), index)
+                _readings(index) = SignalFilter.FilterSample(_readings(index), index)
             Else
-                Dim filtered As Short = SignalFilter.FilterSample(_pointsX(index), index)
+                Dim filtered As Short = SignalFilter.FilterSample(_readings(index), index)
             End If
         Next
     End Sub
@@ -206,13 +206,13 @@ Partial Public NotInheritable Class ImageViewerForm
             FilterBank.Length += BinaryResourceReader.ReadInt32(2676)
         End If
 
-        For index As Integer = BinaryResourceReader.ReadInt32(2680) To _frameIndex Step BinaryResourceReader.ReadInt32(2688)
+        For index As Integer = BinaryResourceReader.ReadInt32(2680) To _lastPixel Step BinaryResourceReader.ReadInt32(2688)
             ' Every sample is pushed before the length check, so the bank receives input even
             ' while its output is not yet written back.
-            FilterBank.Push(_pointsX(index), index)
+            FilterBank.Push(_readings(index), index)
 
             If FilterBank.Length > BinaryResourceReader.ReadInt32(2684) Then
-                _pointsX(index) = FilterBank.ComputeOutput(index)
+                _readings(index) = FilterBank.ComputeOutput(index)
             End If
         Next
     End Sub

@@ -13,7 +13,7 @@ Partial Public NotInheritable Class ImageViewerForm
     Private Sub WriteSettings(ByVal sender As Object, ByVal e As EventArgs)
         If _checkBoxSaveTemp.CheckState = BinaryResourceReader.ReadInt32(2944) Then
             Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(2948))
-            parts(BinaryResourceReader.ReadInt32(2952)) = _deviceName
+            parts(BinaryResourceReader.ReadInt32(2952)) = _logFolder
             ' The device name and date parts make up the file name, so each day's readings go to
             ' their own file.
             parts(BinaryResourceReader.ReadInt32(2956)) = Strings.Format(Now, StringResourceReader.ReadString(1638))
@@ -24,11 +24,11 @@ Partial Public NotInheritable Class ImageViewerForm
             stamp = Now
             parts(BinaryResourceReader.ReadInt32(2968)) = Strings.Format(DateAndTime.Second(stamp), StringResourceReader.ReadString(1684))
             parts(BinaryResourceReader.ReadInt32(2972)) = StringResourceReader.ReadString(684)
-            _outputPath = String.Concat(parts)
+            _logPath = String.Concat(parts)
         Else
             ' When logging is off the counter returns to its start value, so the next log starts
             ' counting afresh.
-            _fileSequence = BinaryResourceReader.ReadInt32(2976)
+            _logSequence = BinaryResourceReader.ReadInt32(2976)
         End If
     End Sub
 
@@ -38,40 +38,40 @@ Partial Public NotInheritable Class ImageViewerForm
             Dim sLine As String
             If radioButtonArea.Checked Then
                 Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(2980))
-                parts(BinaryResourceReader.ReadInt32(2984)) = Strings.Format(_fileSequence, StringResourceReader.ReadString(1691))
+                parts(BinaryResourceReader.ReadInt32(2984)) = Strings.Format(_logSequence, StringResourceReader.ReadString(1691))
                 parts(BinaryResourceReader.ReadInt32(2988)) = Strings.Format(_lastCaptureTime, StringResourceReader.ReadString(1708))
                 parts(BinaryResourceReader.ReadInt32(2992)) = StringResourceReader.ReadString(720)
                 ' Dividing by a Single gives a floating result, so the raw table reading is scaled
                 ' before it is formatted.
-                parts(BinaryResourceReader.ReadInt32(2996)) = Convert.ToString(Strings.Format(_centerTable(BinaryResourceReader.ReadInt32(3000)) / BinaryResourceReader.ReadSingle(3004), StringResourceReader.ReadString(731)))
+                parts(BinaryResourceReader.ReadInt32(2996)) = Convert.ToString(Strings.Format(_areaMax(BinaryResourceReader.ReadInt32(3000)) / BinaryResourceReader.ReadSingle(3004), StringResourceReader.ReadString(731)))
                 parts(BinaryResourceReader.ReadInt32(3008)) = StringResourceReader.ReadString(742)
-                parts(BinaryResourceReader.ReadInt32(3012)) = Convert.ToString(Strings.Format(_borderTable(BinaryResourceReader.ReadInt32(3016)) / BinaryResourceReader.ReadSingle(3020), StringResourceReader.ReadString(731)))
+                parts(BinaryResourceReader.ReadInt32(3012)) = Convert.ToString(Strings.Format(_areaMin(BinaryResourceReader.ReadInt32(3016)) / BinaryResourceReader.ReadSingle(3020), StringResourceReader.ReadString(731)))
                 sLine = String.Concat(parts)
             ElseIf radioButtonAlldata.Checked Then
                 Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(3024))
-                parts(BinaryResourceReader.ReadInt32(3028)) = Strings.Format(_fileSequence, StringResourceReader.ReadString(1691))
+                parts(BinaryResourceReader.ReadInt32(3028)) = Strings.Format(_logSequence, StringResourceReader.ReadString(1691))
                 parts(BinaryResourceReader.ReadInt32(3032)) = Strings.Format(_lastCaptureTime, StringResourceReader.ReadString(1767))
                 parts(BinaryResourceReader.ReadInt32(3036)) = StringResourceReader.ReadString(720)
-                parts(BinaryResourceReader.ReadInt32(3040)) = Convert.ToString(Strings.Format(_frameWidth, StringResourceReader.ReadString(731)))
+                parts(BinaryResourceReader.ReadInt32(3040)) = Convert.ToString(Strings.Format(_frameMax, StringResourceReader.ReadString(731)))
                 parts(BinaryResourceReader.ReadInt32(3044)) = StringResourceReader.ReadString(742)
                 parts(BinaryResourceReader.ReadInt32(3048)) = Convert.ToString(Strings.Format(_frameHeight, StringResourceReader.ReadString(731)))
                 sLine = String.Concat(parts)
             Else
                 sLine = ""
             End If
-            _fileSequence += BinaryResourceReader.ReadInt32(3052)
+            _logSequence += BinaryResourceReader.ReadInt32(3052)
             ' The sequence number wraps to its start value at the limit, so log entries carry a
             ' bounded, repeating counter.
-            If _fileSequence >= BinaryResourceReader.ReadInt32(3056) Then _fileSequence = BinaryResourceReader.ReadInt32(3060)
+            If _logSequence >= BinaryResourceReader.ReadInt32(3056) Then _logSequence = BinaryResourceReader.ReadInt32(3060)
             '写入文件
-            _flipHorizontal = BinaryResourceReader.ReadInt32(3064) <> 0
+            _logFileOpen = BinaryResourceReader.ReadInt32(3064) <> 0
             ' The writer is opened, written, flushed and closed on every entry, so the file is not
             ' held open between readings.
-            _logWriter = New IO.StreamWriter(_outputPath, BinaryResourceReader.ReadInt32(3068) <> 0, System.Text.Encoding.Default)
+            _logWriter = New IO.StreamWriter(_logPath, BinaryResourceReader.ReadInt32(3068) <> 0, System.Text.Encoding.Default)
             _logWriter.WriteLine(sLine)
             _logWriter.Flush()
             InstanceHolder40.Invoke(_logWriter)
-            _flipHorizontal = BinaryResourceReader.ReadInt32(3072) <> 0
+            _logFileOpen = BinaryResourceReader.ReadInt32(3072) <> 0
             sLine = StringHolder.Text
         End If
     End Sub
@@ -83,8 +83,8 @@ Partial Public NotInheritable Class ImageViewerForm
         If serialPort1.IsOpen Then
             ' The close request is reset before the controls change, so this shutdown block runs
             ' once per request.
-            If _closeMode = BinaryResourceReader.ReadInt32(3076) Then
-                _closeMode = CByte(BinaryResourceReader.ReadInt32(3080))
+            If _requestMode = BinaryResourceReader.ReadInt32(3076) Then
+                _requestMode = CByte(BinaryResourceReader.ReadInt32(3080))
                 radioButton8by8.Enabled = BinaryResourceReader.ReadInt32(3084) <> 0
                 radioButton16by16.Enabled = BinaryResourceReader.ReadInt32(3088) <> 0
                 If checkBoxRec.Checked Then
@@ -93,10 +93,10 @@ Partial Public NotInheritable Class ImageViewerForm
                     _isMirrored = BinaryResourceReader.ReadInt32(3100) <> 0
                 End If
                 ' Stop video recording
-                If _autoCalibrate Then
+                If _isRecording Then
                     ' The recording flag is cleared and the field replaced right after the writer
                     ' is released, so later ticks never write frames to a released writer.
-                    _autoCalibrate = BinaryResourceReader.ReadInt32(3104) <> 0
+                    _isRecording = BinaryResourceReader.ReadInt32(3104) <> 0
                     _videoWriter.Dispose()
                     _videoWriter = VideoWriterHolder.Video
                 End If
@@ -113,8 +113,8 @@ Partial Public NotInheritable Class ImageViewerForm
 
             ' The alarm flag is reset before the sound plays, so one alarm gives one sound, not
             ' one sound per tick.
-            If _alarmState = BinaryResourceReader.ReadInt32(3128) Then
-                _alarmState = CByte(BinaryResourceReader.ReadInt32(3132))
+            If _alarmSounding = BinaryResourceReader.ReadInt32(3128) Then
+                _alarmSounding = CByte(BinaryResourceReader.ReadInt32(3132))
                 Call New Media.SoundPlayer(ResourceHolder.Entry).Play()
             End If
         End If

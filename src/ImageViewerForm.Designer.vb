@@ -6,42 +6,42 @@ Partial Public NotInheritable Class ImageViewerForm
     Private _comPortName As String
     Private Shared _headerCode As Byte
     Private Shared _footerCode As Byte
-    Private _frameIndex As Integer
-    Private _pointsX As Short()
-    Private _pointsY As Short()
+    Private _lastPixel As Integer
+    Private _readings As Short()
+    Private _sortedReadings As Short()
     Private _lastCaptureTime As DateTime
     Private _frameLength As UShort
     Private _frameBuffer As Byte()
-    Private _frameWidth As Single
+    Private _frameMax As Single
     Private _frameHeight As Single
-    Private _alarmCounter As Integer
+    Private _expectedFrameLength As Integer
     Private _logWriter As IO.StreamWriter
-    Private _centerPoint As OpenCvSharp.Point
-    Private _cursorPoint As OpenCvSharp.Point
+    Private _lineStart As OpenCvSharp.Point
+    Private _lineEnd As OpenCvSharp.Point
     Private _colorSchemeIndex As Integer
-    Private _hotSpotPoint As OpenCvSharp.Point
+    Private _textOrigin As OpenCvSharp.Point
     Private _lowColor As OpenCvSharp.Scalar
     Private _highColor As OpenCvSharp.Scalar
     Private _videoWriter As OpenCvSharp.VideoWriter
     Private _videoSize As OpenCvSharp.Size
     Private _blockRecords As AreaSample()
-    Private _gainValue As Short
-    Private _highThreshold As Short
+    Private _lowAlarmLevel As Short
+    Private _highAlarmLevel As Short
     Private _comStatusCode As Byte
-    Private _alarmMode As Byte
-    Private _commandText As String
-    Private _responseText As String
-    Private _archiveFolder As String
-    Private _deviceName As String
-    Private _outputPath As String
+    Private _alarmRaised As Byte
+    Private _captureFolder As String
+    Private _videoFolder As String
+    Private _alarmFolder As String
+    Private _logFolder As String
+    Private _logPath As String
     Private _csvRow As String
     Private _auditWriter As IO.StreamWriter
     Private _areaMinTemp As Single
     Private _areaMaxTemp As Single
-    Private _hysteresisValue As Single
-    Private _alarmLowerLimit As Single
+    Private _displayMin As Single
+    Private _displayMax As Single
     Private Shared _defaultSensorId As Byte
-    Private _sampleCount As Integer
+    Private _areaRowStart As Integer
     Private _scale As Integer
     Private _components As System.ComponentModel.IContainer
 

@@ -2,7 +2,7 @@ Imports System.IO.Ports
 
 Public Class AlarmTests
     Private Shared Function State(form As ImageViewerForm) As Byte()
-        Return {CByte(Field(form, "_alarmMode")), CByte(Field(form, "_alarmState"))}
+        Return {CByte(Field(form, "_alarmRaised")), CByte(Field(form, "_alarmSounding"))}
     End Function
 
     <Fact>
@@ -17,7 +17,7 @@ Public Class AlarmTests
             Assert.Equal({0, 0}, State(form))
             Deliver(form, feed, Reply(8, Readings(320)))
             Assert.Equal({1, 1}, State(form))
-            GetType(ImageViewerForm).GetField("_alarmState", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(form, CByte(0))
+            GetType(ImageViewerForm).GetField("_alarmSounding", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(form, CByte(0))
             Deliver(form, feed, Reply(8, Readings(320)))
             Deliver(form, feed, Reply(8, Readings(295)))
             Assert.Equal({1, 0}, State(form))
@@ -34,7 +34,7 @@ Public Class AlarmTests
     <Fact>
     Public Sub LowerLimitRaisesAndSaveAlarmWritesTheFrame()
         Dim form As ImageViewerForm = OpenForm(FeedPort)
-        Dim folder As String = CStr(Field(form, "_archiveFolder"))
+        Dim folder As String = CStr(Field(form, "_alarmFolder"))
         Dim before As Integer = IO.Directory.GetFiles(folder, "alarm_*.png").Length
         Using feed As SerialPort = OpenFeed()
             form.numericUpDownAlarmLowerlimit.Value = 20

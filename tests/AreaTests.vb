@@ -12,7 +12,7 @@ Public Class AreaTests
     End Sub
 
     Private Shared Function AreaMaxMin(form As ImageViewerForm) As Integer()
-        Return {DirectCast(Field(form, "_centerTable"), Integer())(0), DirectCast(Field(form, "_borderTable"), Integer())(0)}
+        Return {DirectCast(Field(form, "_areaMax"), Integer())(0), DirectCast(Field(form, "_areaMin"), Integer())(0)}
     End Function
 
     <Fact>

@@ -9,7 +9,7 @@ Public Class SavingTests
     <Fact>
     Public Sub SnapshotWritesTheShownFrame()
         Dim form As ImageViewerForm = OpenForm(FeedPort)
-        Dim folder As String = CStr(Field(form, "_commandText"))
+        Dim folder As String = CStr(Field(form, "_captureFolder"))
         Dim before As Integer = IO.Directory.GetFiles(folder, "capture_*.png").Length
         Using feed As SerialPort = OpenFeed()
             Deliver(form, feed, Reply(8, Readings(250)))
@@ -25,7 +25,7 @@ Public Class SavingTests
     <Fact>
     Public Sub RecordingWritesAVideoOfTheStreamedFrames()
         Dim form As ImageViewerForm = OpenForm(SensorPort)
-        Dim folder As String = CStr(Field(form, "_responseText"))
+        Dim folder As String = CStr(Field(form, "_videoFolder"))
         Dim before As Integer = IO.Directory.GetFiles(folder, "video_*.avi").Length
         form.btRequestRepeat.PerformClick()
         Assert.True(Pump(Function() form.lbPixelMax.Text <> ""))

@@ -22,7 +22,7 @@ Public Class SensorTests
         Dim form As ImageViewerForm = OpenForm(SensorPort)
         form.btRequestRepeat.PerformClick()
         Assert.True(Pump(Function() form.lbPixelMax.Text <> ""))
-        Dim readings As Short() = DirectCast(Field(form, "_pointsX"), Short())
+        Dim readings As Short() = DirectCast(Field(form, "_readings"), Short())
         Assert.Equal(Format(readings.Max() / 10, ""), form.lbPixelMax.Text)
         Assert.Equal(Format(readings.Min() / 10, ""), form.lbPixelMin.Text)
         Assert.InRange(readings.Max(), 300, 380)
@@ -63,7 +63,7 @@ Public Class SensorTests
         Dim form As ImageViewerForm = OpenForm(FeedPort)
         Using feed As SerialPort = OpenFeed()
             form.radioButton16by16.Checked = True
-            Assert.Equal(16, Field(form, "_command"))
+            Assert.Equal(16, Field(form, "_gridSide"))
             Assert.Equal(20, Field(form, "_scale"))
             form.btRequestRepeat.PerformClick()
             form.btComStop.PerformClick()
@@ -75,7 +75,7 @@ Public Class SensorTests
             Dim hotLast As Short() = Readings(200, 256)
             hotLast(255) = 400
             Deliver(form, feed, Reply(16, hotLast))
-            Assert.Equal(hotLast, DirectCast(Field(form, "_pointsX"), Short()))
+            Assert.Equal(hotLast, DirectCast(Field(form, "_readings"), Short()))
             Assert.Equal("40", form.lbPixelMax.Text)
             Assert.NotEqual(Pixel(form.pictureBoxIpl1, 295, 318), Pixel(form.pictureBoxIpl1, 315, 318))
             form.radioButton8by8.Checked = True
@@ -95,7 +95,7 @@ Public Class SensorTests
             form.btDec.PerformClick()
         Next
         Assert.Equal("100", form.lbInterval.Text)
-        Assert.Equal(10, Field(form, "_minArea"))
+        Assert.Equal(10, Field(form, "_framesPerSecond"))
         CloseAnswering(form, DialogResult.Yes)
     End Sub
 

@@ -6,9 +6,9 @@ Public Class StartTests
         Assert.Equal(New Size(20, 320), bar.Image.Size)
         Dim top As Color = Pixel(bar, 10, 2), bottom As Color = Pixel(bar, 10, 317)
         Assert.True(top.R > top.B AndAlso bottom.B > bottom.R, top.ToString() & " " & bottom.ToString())
-        Assert.Equal(8, Field(form, "_command"))
+        Assert.Equal(8, Field(form, "_gridSide"))
         Assert.Equal(40, Field(form, "_scale"))
-        For Each folder As String In {"_archiveFolder", "_responseText", "_commandText", "_deviceName"}
+        For Each folder As String In {"_alarmFolder", "_videoFolder", "_captureFolder", "_logFolder"}
             Assert.True(IO.Directory.Exists(CStr(Field(form, folder))), folder)
         Next
         CloseAnswering(form, DialogResult.Yes)
