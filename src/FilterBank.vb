@@ -4,7 +4,7 @@ Module FilterBank
         Public WritePosition As Integer
     End Structure
     Public Channels() As ChannelBuffer
-    Public Length As Integer
+    Public SampleCount As Integer
     Dim TapCount As Byte = CByte(BinaryResourceReader.ReadInt32(0))
     Dim Coefficients() As Double = {BinaryResourceReader.ReadDouble(8), BinaryResourceReader.ReadDouble(16), BinaryResourceReader.ReadDouble(24), BinaryResourceReader.ReadDouble(32), BinaryResourceReader.ReadDouble(40)}
     Public Sub Initialize(ByVal a As UInt32)
@@ -16,7 +16,7 @@ Module FilterBank
         ' throws OverflowException instead of wrapping.
         d = a * a - BinaryResourceReader.ReadInt32(48)
         ReDim Channels(CInt(d) + BinaryResourceReader.ReadInt32(52) - 1)
-        Length = BinaryResourceReader.ReadInt32(56)
+        SampleCount = BinaryResourceReader.ReadInt32(56)
 
         For b = BinaryResourceReader.ReadInt32(60) To CInt(d) Step BinaryResourceReader.ReadInt32(68)
             ' ChannelBuffer is a structure, so fields are set through the array element; a copy in

@@ -3,19 +3,19 @@ Imports OpenCvSharp
 Partial Public NotInheritable Class ImageViewerForm
     Inherits Form
 
-    Private NotInheritable Class AreaSampleArrayHolder
-        Friend Shared Items As AreaSample()
+    Private NotInheritable Class LevelSampleArrayHolder
+        Friend Shared Items As LevelSample()
     End Class
 
     ''' <summary>
     ''' The 0 to 255 level of a raw reading within the display range low to high.
     ''' </summary>
-    Private Function ComputeLevelPercent(value As Single, low As Single, high As Single) As Single
+    Private Function ComputeLevel(value As Single, low As Single, high As Single) As Single
         Return Math.Min(Math.Max((value - low) * 255 / Math.Max(high - low, 1), 0), 255)
     End Function
 
     Private Function ComputeLevelFraction(index As Integer, low As Single, high As Single) As Single
-        Return ComputeLevelPercent(index, low, high)
+        Return ComputeLevel(index, low, high)
     End Function
 
     ''' <summary>

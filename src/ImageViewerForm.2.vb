@@ -10,7 +10,7 @@ Partial Public NotInheritable Class ImageViewerForm
         ' Re-enters this same method on the UI thread with the same argument. Exit Sub keeps the
         ' worker thread from touching the labels and the image.
         If Me.InvokeRequired Then       '---为了保证控件交叉访问，调用invoke进行跨线程访问
-            Dim handler As New StateChangedHandler(AddressOf UpdateFrame)
+            Dim handler As New UpdateFrameHandler(AddressOf UpdateFrame)
             Dim args() As Object = New Object(BinaryResourceReader.ReadInt32(200) - 1) {}
             args(BinaryResourceReader.ReadInt32(204)) = a
             Me.Invoke(handler, args)
@@ -57,15 +57,15 @@ Partial Public NotInheritable Class ImageViewerForm
                     lowPart = CShort(BinaryResourceReader.ReadInt32(292))
                     UpdateHistory()
                     If _firEnabled Then
-                        EncodeSamples()
+                        ApplyFir()
                     End If
                     If _iirEnabled Then
-                        SmoothSamples()
+                        ApplyIir()
                     End If
-                    ' _frameMax holds the frame maximum and _frameHeight the minimum. Both are
+                    ' _frameMax holds the frame maximum and _frameMin the minimum. Both are
                     ' taken after the history, encode and smoothing steps.
                     _frameMax = CSng(Linq.Enumerable.Max(_readings) / BinaryResourceReader.ReadDouble(296))
-                    _frameHeight = CSng(Linq.Enumerable.Min(_readings) / BinaryResourceReader.ReadDouble(304))
+                    _frameMin = CSng(Linq.Enumerable.Min(_readings) / BinaryResourceReader.ReadDouble(304))
                     _hasFrame = BinaryResourceReader.ReadInt32(312) <> 0
                     row = CUShort(BinaryResourceReader.ReadInt32(316))
                 Else
@@ -80,7 +80,7 @@ Partial Public NotInheritable Class ImageViewerForm
                     ProcessFrame()
                     WriteLogEntry2()
                     lbPixelMax.Text = Format(_frameMax, StringResourceReader.ReadString(571))
-                    lbPixelMin.Text = Format(_frameHeight, StringResourceReader.ReadString(571))
+                    lbPixelMin.Text = Format(_frameMin, StringResourceReader.ReadString(571))
                 End If
             Else
                 serialPort1.DiscardInBuffer()

@@ -13,7 +13,7 @@ Partial Public NotInheritable Class ImageViewerForm
         For blockIndex As Integer = BinaryResourceReader.ReadInt32(724) To _lastPixel Step BinaryResourceReader.ReadInt32(728)
             ' Stores each reading's level as a byte. CByte throws OverflowException for a
             ' result outside 0 to 255.
-            _blockRecords(blockIndex).Value.Item0 = CByte(ComputeLevelPercent(_readings(blockIndex), _displayMin, _displayMax))
+            _blockRecords(blockIndex).Value.Item0 = CByte(ComputeLevel(_readings(blockIndex), _displayMin, _displayMax))
         Next
 
         If _gridSide = BinaryResourceReader.ReadInt32(732) Then
@@ -22,7 +22,7 @@ Partial Public NotInheritable Class ImageViewerForm
                     ' Cells are filled in row-major order, the same order in which _readings is
                     ' indexed for the labels. pixelIndex is a UShort, so CUShort throws once
                     ' it passes 65535.
-                    _levels8.Set(Of AreaSample)(row, col, _blockRecords(pixelIndex))
+                    _levels8.Set(Of LevelSample)(row, col, _blockRecords(pixelIndex))
                     pixelIndex = CUShort(pixelIndex + BinaryResourceReader.ReadInt32(752))
                 Next
             Next
@@ -36,7 +36,7 @@ Partial Public NotInheritable Class ImageViewerForm
         ElseIf _gridSide = BinaryResourceReader.ReadInt32(792) Then
             For row As Integer = BinaryResourceReader.ReadInt32(800) To _gridSide - BinaryResourceReader.ReadInt32(796) Step BinaryResourceReader.ReadInt32(820)
                 For col As Integer = BinaryResourceReader.ReadInt32(808) To _gridSide - BinaryResourceReader.ReadInt32(804) Step BinaryResourceReader.ReadInt32(816)
-                    _levels16.Set(Of AreaSample)(row, col, _blockRecords(pixelIndex))
+                    _levels16.Set(Of LevelSample)(row, col, _blockRecords(pixelIndex))
                     pixelIndex = CUShort(pixelIndex + BinaryResourceReader.ReadInt32(812))
                 Next
             Next

@@ -8,7 +8,7 @@ Partial Public NotInheritable Class ImageViewerForm
     ''' must stay in this order. Both are Do...Loop While, so each body runs once even if the start
     ''' index is already past the end.
     ''' </summary>
-    Private Sub RefreshPreview()
+    Private Sub DrawHeatBar()
 
         Dim index As Integer = BinaryResourceReader.ReadInt32(1612)
         Do
@@ -18,7 +18,7 @@ Partial Public NotInheritable Class ImageViewerForm
 
         Dim sampleIndex As Integer = BinaryResourceReader.ReadInt32(1632)
         Do
-            _heatBarLevels.Set(Of AreaSample)(sampleIndex, _areaRecords(sampleIndex))
+            _heatBarLevels.Set(Of LevelSample)(sampleIndex, _areaRecords(sampleIndex))
             sampleIndex += BinaryResourceReader.ReadInt32(1636)
         Loop While sampleIndex <= BinaryResourceReader.ReadInt32(1640)
 
@@ -48,11 +48,11 @@ Partial Public NotInheritable Class ImageViewerForm
         ' uses.
         labelColorSchemes.Text = CType(_filterIndex, ColormapTypes).ToString()
 
-        RefreshPreview()
+        DrawHeatBar()
 
     End Sub
     Private Sub OnFilterDownClick(sender As Object, e As EventArgs)
-        ' The upper bound keeps the increment within the colour schemes the cast in RefreshPreview
+        ' The upper bound keeps the increment within the colour schemes the cast in DrawHeatBar
         ' accepts.
         If (_filterIndex < BinaryResourceReader.ReadInt32(1684)) Then
             _filterIndex += BinaryResourceReader.ReadInt32(1688)
@@ -60,7 +60,7 @@ Partial Public NotInheritable Class ImageViewerForm
 
         labelColorSchemes.Text = CType(_filterIndex, ColormapTypes).ToString()
 
-        RefreshPreview()
+        DrawHeatBar()
 
     End Sub
     Private Sub InitializeGrid(sender As Object, e As EventArgs)
@@ -78,11 +78,11 @@ Partial Public NotInheritable Class ImageViewerForm
         ' minus the offset.
         _lastPixel = _gridSide * _gridSide - BinaryResourceReader.ReadInt32(1708)
 
-        SignalFilter._channels = ChannelArrayHolder.Items
+        SignalFilter.Channels = ChannelArrayHolder.Items
         FilterBank.Channels = ItemListHolder.Items
         _readings = ShortArrayHolder.Samples
         _sortedReadings = ShortArrayHolder.Samples
-        _blockRecords = AreaSampleArrayHolder.Items
+        _blockRecords = LevelSampleArrayHolder.Items
 
         ' The filters are sized from _gridSide. This must come after the mode branch above.
         SignalFilter.Initialize(CUInt(_gridSide))
@@ -96,7 +96,7 @@ Partial Public NotInheritable Class ImageViewerForm
         _sortedReadings = ShortArrayFactory.Create(_lastPixel + BinaryResourceReader.ReadInt32(1716))
         ' VB array bounds are upper indices, so the -1 gives exactly _lastPixel plus the offset
         ' elements.
-        _blockRecords = New AreaSample(_lastPixel + BinaryResourceReader.ReadInt32(1720) - 1) {}
+        _blockRecords = New LevelSample(_lastPixel + BinaryResourceReader.ReadInt32(1720) - 1) {}
 
     End Sub
     Private Sub OnMouseDownSelect(sender As Object, e As MouseEventArgs)

@@ -141,9 +141,9 @@ Partial Public NotInheritable Class ImageViewerForm
                 ElseIf _gridSide = BinaryResourceReader.ReadInt32(2328) Then
                     SendPacket(CUShort(BinaryResourceReader.ReadInt32(2332)))
                 End If
-                ' The packet goes out before the timer starts, and _lowerLimit is passed for
+                ' The packet goes out before the timer starts, and _requestInterval is passed for
                 ' both timer arguments.
-                SelfInstanceHolder104.Invoke(_captureTimer, _lowerLimit, _lowerLimit)
+                SelfInstanceHolder104.Invoke(_captureTimer, _requestInterval, _requestInterval)
             End If
         Else
             MessageBox.Show(StringResourceReader.ReadString(818))

@@ -6,35 +6,35 @@ Partial Public NotInheritable Class ImageViewerForm
 
 #Region " FRAME RATE "
 
-    Private Sub ZoomInClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleIntervalIncClick(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The bound is tested before the step, so the stepped value itself is not compared with
         ' it.
-        If _lowerLimit < BinaryResourceReader.ReadInt32(2384) Then
-            _lowerLimit += BinaryResourceReader.ReadInt32(2388)
+        If _requestInterval < BinaryResourceReader.ReadInt32(2384) Then
+            _requestInterval += BinaryResourceReader.ReadInt32(2388)
         End If
         ' _framesPerSecond is derived from the limit after it has been stepped. \ truncates, so a limit
         ' larger than the numerator gives zero, and the fallback below replaces it. A limit of
         ' zero would throw.
-        _framesPerSecond = BinaryResourceReader.ReadInt32(2392) \ _lowerLimit
+        _framesPerSecond = BinaryResourceReader.ReadInt32(2392) \ _requestInterval
         If _framesPerSecond = 0 Then
             _framesPerSecond = BinaryResourceReader.ReadInt32(2396)
         End If
 
-        lbInterval.Text = Convert.ToString(Strings.Format(_lowerLimit, StringResourceReader.ReadString(883)))
+        lbInterval.Text = Convert.ToString(Strings.Format(_requestInterval, StringResourceReader.ReadString(883)))
     End Sub
 
-    Private Sub ZoomOutClick(ByVal sender As Object, ByVal e As System.EventArgs)
-        ' _lowerLimit is a UShort. If the step is larger than the current value, the result would
+    Private Sub HandleIntervalDecClick(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' _requestInterval is a UShort. If the step is larger than the current value, the result would
         ' be negative, which throws OverflowException under default overflow checking.
-        If _lowerLimit > BinaryResourceReader.ReadInt32(2400) Then
-            _lowerLimit -= BinaryResourceReader.ReadInt32(2404)
+        If _requestInterval > BinaryResourceReader.ReadInt32(2400) Then
+            _requestInterval -= BinaryResourceReader.ReadInt32(2404)
         End If
-        _framesPerSecond = BinaryResourceReader.ReadInt32(2408) \ _lowerLimit
+        _framesPerSecond = BinaryResourceReader.ReadInt32(2408) \ _requestInterval
         If _framesPerSecond = 0 Then
             _framesPerSecond = BinaryResourceReader.ReadInt32(2412)
         End If
 
-        lbInterval.Text = Convert.ToString(Strings.Format(_lowerLimit, StringResourceReader.ReadString(883)))
+        lbInterval.Text = Convert.ToString(Strings.Format(_requestInterval, StringResourceReader.ReadString(883)))
     End Sub
 
     Private Sub UpdateInfoLabel(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -92,9 +92,9 @@ Partial Public NotInheritable Class ImageViewerForm
 
     Private Sub SyncPendingFlag(ByVal sender As Object, ByVal e As System.EventArgs)
         If checkBoxFir.Checked Then
-            ' Resetting FilterBank.Length restarts the warm-up in EncodeSamples, so filtered
+            ' Resetting FilterBank.SampleCount restarts the warm-up in ApplyFir, so filtered
             ' output is held back again until the length grows past its threshold.
-            FilterBank.Length = BinaryResourceReader.ReadInt32(2560)
+            FilterBank.SampleCount = BinaryResourceReader.ReadInt32(2560)
             _firEnabled = BinaryResourceReader.ReadInt32(2564)
         Else
             _firEnabled = BinaryResourceReader.ReadInt32(2568)
@@ -182,7 +182,7 @@ Partial Public NotInheritable Class ImageViewerForm
 
 #Region " FILTER handler "
 
-    Private Sub SmoothSamples()
+    Private Sub ApplyIir()
         ' SampleCount grows by one step per call until it reaches the cap, so filtered values
         ' appear only after several calls.
         If SignalFilter.SampleCount < BinaryResourceReader.ReadInt32(2652) Then
@@ -201,9 +201,9 @@ Partial Public NotInheritable Class ImageViewerForm
         Next
     End Sub
 
-    Private Sub EncodeSamples()
-        If FilterBank.Length < BinaryResourceReader.ReadInt32(2672) Then
-            FilterBank.Length += BinaryResourceReader.ReadInt32(2676)
+    Private Sub ApplyFir()
+        If FilterBank.SampleCount < BinaryResourceReader.ReadInt32(2672) Then
+            FilterBank.SampleCount += BinaryResourceReader.ReadInt32(2676)
         End If
 
         For index As Integer = BinaryResourceReader.ReadInt32(2680) To _lastPixel Step BinaryResourceReader.ReadInt32(2688)
@@ -211,7 +211,7 @@ Partial Public NotInheritable Class ImageViewerForm
             ' while its output is not yet written back.
             FilterBank.Push(_readings(index), index)
 
-            If FilterBank.Length > BinaryResourceReader.ReadInt32(2684) Then
+            If FilterBank.SampleCount > BinaryResourceReader.ReadInt32(2684) Then
                 _readings(index) = FilterBank.ComputeOutput(index)
             End If
         Next

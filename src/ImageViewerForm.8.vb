@@ -4,13 +4,13 @@ Imports System.IO
 Partial Public NotInheritable Class ImageViewerForm
     Inherits Form
 
-    Private Sub CheckWindowSize(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub HandleFixedScaleChanged(ByVal sender As Object, ByVal e As EventArgs)
         If Decimal.Compare(_numericUpDownScaleMinFixed.Value, _numericUpDownScaleMaxFixed.Value) >= BinaryResourceReader.ReadInt32(2940) Then
             _numericUpDownScaleMinFixed.Value = Decimal.Subtract(_numericUpDownScaleMaxFixed.Value, 1D)
         End If
     End Sub
 
-    Private Sub WriteSettings(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub HandleSaveTempChanged(ByVal sender As Object, ByVal e As EventArgs)
         If _checkBoxSaveTemp.CheckState = BinaryResourceReader.ReadInt32(2944) Then
             Dim parts As String() = ArrayFactory.Create(BinaryResourceReader.ReadInt32(2948))
             parts(BinaryResourceReader.ReadInt32(2952)) = _logFolder
@@ -54,7 +54,7 @@ Partial Public NotInheritable Class ImageViewerForm
                 parts(BinaryResourceReader.ReadInt32(3036)) = StringResourceReader.ReadString(720)
                 parts(BinaryResourceReader.ReadInt32(3040)) = Convert.ToString(Strings.Format(_frameMax, StringResourceReader.ReadString(731)))
                 parts(BinaryResourceReader.ReadInt32(3044)) = StringResourceReader.ReadString(742)
-                parts(BinaryResourceReader.ReadInt32(3048)) = Convert.ToString(Strings.Format(_frameHeight, StringResourceReader.ReadString(731)))
+                parts(BinaryResourceReader.ReadInt32(3048)) = Convert.ToString(Strings.Format(_frameMin, StringResourceReader.ReadString(731)))
                 sLine = String.Concat(parts)
             Else
                 sLine = ""
@@ -78,7 +78,7 @@ Partial Public NotInheritable Class ImageViewerForm
 #End Region
 
 #Region "Timer for update ui"
-    Private Sub UpdateRecording(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub HandleComCloseClick(ByVal sender As Object, ByVal e As EventArgs)
         'Update UI
         If serialPort1.IsOpen Then
             ' The close request is reset before the controls change, so this shutdown block runs

@@ -38,22 +38,22 @@ Partial Public Class ImageViewerForm
     ''' a arrives as Object, so CBool converts it: Nothing becomes False, and a value with no
     ''' Boolean conversion throws InvalidCastException here, before UpdateFrame runs.
     ''' </summary>
-    Private Sub HandleCameraEvent(ByVal a As Object)
+    Private Sub HandleCaptureTick(ByVal a As Object)
         UpdateFrame(CBool(a))
     End Sub
 
     ''' <summary>
-    ''' A Structure is copied on assignment, so changing a copied AreaSample leaves the original's
+    ''' A Structure is copied on assignment, so changing a copied LevelSample leaves the original's
     ''' two Vec2b bytes unchanged.
     ''' </summary>
-    Private Structure AreaSample
+    Private Structure LevelSample
         Public Value As OpenCvSharp.Vec2b
     End Structure
 
-    Private Delegate Sub StateChangedHandler(ByVal State As Boolean)
+    Private Delegate Sub UpdateFrameHandler(ByVal State As Boolean)
 
     ''' <summary>
-    ''' Like AreaSample, but the wrapped Vec3b holds three bytes.
+    ''' Like LevelSample, but the wrapped Vec3b holds three bytes.
     ''' </summary>
     Private Structure Pixel3bHolder
         Public Value As OpenCvSharp.Vec3b

@@ -13,7 +13,7 @@ Partial Public NotInheritable Class ImageViewerForm
     Private _frameLength As UShort
     Private _frameBuffer As Byte()
     Private _frameMax As Single
-    Private _frameHeight As Single
+    Private _frameMin As Single
     Private _expectedFrameLength As Integer
     Private _logWriter As IO.StreamWriter
     Private _lineStart As OpenCvSharp.Point
@@ -24,7 +24,7 @@ Partial Public NotInheritable Class ImageViewerForm
     Private _highColor As OpenCvSharp.Scalar
     Private _videoWriter As OpenCvSharp.VideoWriter
     Private _videoSize As OpenCvSharp.Size
-    Private _blockRecords As AreaSample()
+    Private _blockRecords As LevelSample()
     Private _lowAlarmLevel As Short
     Private _highAlarmLevel As Short
     Private _comStatusCode As Byte
@@ -217,15 +217,15 @@ Partial Public NotInheritable Class ImageViewerForm
         AddHandler pictureBoxIpl1.MouseUp, AddressOf HandleMouseMove2
         AddHandler btRequestRepeat.Click, AddressOf HandleStartClick
         AddHandler btComStop.Click, AddressOf HandleRefreshTick
-        AddHandler _buttonComClose.Click, AddressOf UpdateRecording
-        AddHandler btInc.Click, AddressOf ZoomInClick
-        AddHandler btDec.Click, AddressOf ZoomOutClick
+        AddHandler _buttonComClose.Click, AddressOf HandleComCloseClick
+        AddHandler btInc.Click, AddressOf HandleIntervalIncClick
+        AddHandler btDec.Click, AddressOf HandleIntervalDecClick
         AddHandler radioButtonMirror.CheckedChanged, AddressOf UpdateInfoLabel
         AddHandler checkBoxFir.CheckedChanged, AddressOf SyncPendingFlag
         AddHandler checkBoxIir.CheckedChanged, AddressOf HandleIirCheckedChanged
-        AddHandler _numericUpDownScaleMinFixed.ValueChanged, AddressOf CheckWindowSize
-        AddHandler _numericUpDownScaleMaxFixed.ValueChanged, AddressOf CheckWindowSize
-        AddHandler _checkBoxSaveTemp.CheckedChanged, AddressOf WriteSettings
+        AddHandler _numericUpDownScaleMinFixed.ValueChanged, AddressOf HandleFixedScaleChanged
+        AddHandler _numericUpDownScaleMaxFixed.ValueChanged, AddressOf HandleFixedScaleChanged
+        AddHandler _checkBoxSaveTemp.CheckedChanged, AddressOf HandleSaveTempChanged
         AddHandler checkBoxRec.CheckedChanged, AddressOf HandleRecCheckedChanged
         AddHandler _buttonFindCom.Click, AddressOf HandleFindComClick
         AddHandler _buttonComOpen.Click, AddressOf HandleComOpenClick

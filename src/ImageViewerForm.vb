@@ -11,12 +11,12 @@ Partial Public NotInheritable Class ImageViewerForm
     ''' These starting values are read when the form is constructed, before the constructor body
     ''' runs.
     ''' </summary>
-    Private _lowerLimit As UInt16 = CUShort(BinaryResourceReader.ReadInt32(6724))
+    Private _requestInterval As UInt16 = CUShort(BinaryResourceReader.ReadInt32(6724))
     Private _imageSize As UInt16 = CUShort(BinaryResourceReader.ReadInt32(6728))
     ''' <summary>
     ''' The delegate exists before OnFormLoad, so the timer created there can use it.
     ''' </summary>
-    Private _captureTimerCallback As New TimerCallback(AddressOf HandleCameraEvent)
+    Private _captureTimerCallback As New TimerCallback(AddressOf HandleCaptureTick)
     Private _logSequence As Integer = BinaryResourceReader.ReadInt32(6732)
     Private _requestMode As Byte = CByte(BinaryResourceReader.ReadInt32(6736))
     ''' <summary>
@@ -42,7 +42,7 @@ Partial Public NotInheritable Class ImageViewerForm
     Private _heatBar As New Mat(BinaryResourceReader.ReadInt32(6816), BinaryResourceReader.ReadInt32(6820), MatType.CV_8UC3)
     Private _frame As New Mat(BinaryResourceReader.ReadInt32(6824), BinaryResourceReader.ReadInt32(6828), MatType.CV_8UC3, New Scalar(BinaryResourceReader.ReadDouble(6832), BinaryResourceReader.ReadDouble(6840), BinaryResourceReader.ReadDouble(6848)))
 
-    Private _areaRecords() As AreaSample = New AreaSample(BinaryResourceReader.ReadInt32(6856) - 1) {}
+    Private _areaRecords() As LevelSample = New LevelSample(BinaryResourceReader.ReadInt32(6856) - 1) {}
     Private _alarmSounding As Byte = CByte(BinaryResourceReader.ReadInt32(6860))
     Private _auditFileOpen As Boolean = (BinaryResourceReader.ReadInt32(6864) <> 0)
     Private _minHistory() As Single = New Single(BinaryResourceReader.ReadInt32(6868) - 1) {}
@@ -121,7 +121,7 @@ Partial Public NotInheritable Class ImageViewerForm
             MessageBox.Show(ex.Message)
         End Try
 
-        RefreshPreview()
+        DrawHeatBar()
         UpdateSelection()
         ' The alarm switches on below (lower limit - hysteresis) times the scale, for example (20 -
         ' 2) * 10 = 180, as the limit handlers set it. CShort rounds half to even and throws
@@ -137,7 +137,7 @@ Partial Public NotInheritable Class ImageViewerForm
 
         Try
             ' The arguments are the callback, a Boolean state, the due time and the period, both
-            ' in milliseconds. Callbacks run on thread-pool threads, so HandleCameraEvent must
+            ' in milliseconds. Callbacks run on thread-pool threads, so HandleCaptureTick must
             ' marshal any UI access. The field reference keeps the timer alive.
             _captureTimer = New System.Threading.Timer(_captureTimerCallback, BinaryResourceReader.ReadInt32(188) <> 0, BinaryResourceReader.ReadInt32(192), BinaryResourceReader.ReadInt32(196))
         Catch ex As Exception

@@ -92,7 +92,7 @@ Friend Module Harness
     Friend Sub Deliver(form As ImageViewerForm, feed As SerialPort, reply As Byte())
         feed.Write(reply, 0, reply.Length)
         Pump(Function() form.serialPort1.BytesToRead >= reply.Length, 2000)
-        CallPrivate(form, "HandleCameraEvent", True)
+        CallPrivate(form, "HandleCaptureTick", True)
     End Sub
 
     Friend Function Readings(first As Short, Optional count As Integer = 64) As Short()
