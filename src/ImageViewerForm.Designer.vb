@@ -94,8 +94,8 @@ Partial Public NotInheritable Class ImageViewerForm
     Friend WithEvents radioButton16by16 As RadioButton
     Friend WithEvents radioButton8by8 As RadioButton
     Friend WithEvents _groupBoxInterpolation As GroupBox
-    Friend WithEvents radioButtonResize2 As RadioButton
-    Friend WithEvents radioButtonResize1 As RadioButton
+    Friend WithEvents _cubicRadioButton As RadioButton
+    Friend WithEvents _nearestRadioButton As RadioButton
     Friend WithEvents _groupBoxMirror As GroupBox
     Friend WithEvents radioButtonNormal As RadioButton
     Friend WithEvents radioButtonMirror As RadioButton
@@ -104,14 +104,14 @@ Partial Public NotInheritable Class ImageViewerForm
     Friend WithEvents _comStatusLabel As Label
     Friend WithEvents _buttonFindCom As Button
     Friend WithEvents _buttonComOpen As Button
-    Friend WithEvents comboBoxComPort As ComboBox
+    Friend WithEvents _comPortComboBox As ComboBox
     Friend WithEvents _groupBoxThermalImage As GroupBox
     Friend WithEvents _buttonCapture As Button
     Friend WithEvents checkBoxShowValue As CheckBox
     Friend WithEvents _labelXy As Label
     Friend WithEvents checkBoxGrid As CheckBox
     Friend WithEvents _heatBarPictureBox As OpenCvSharp.UserInterface.PictureBoxIpl
-    Friend WithEvents pictureBoxIpl1 As OpenCvSharp.UserInterface.PictureBoxIpl
+    Friend WithEvents _originPictureBox As OpenCvSharp.UserInterface.PictureBoxIpl
     Friend WithEvents _datePicker As DateTimePicker
     Friend WithEvents _numericUpDownScaleMaxFixed As NumericUpDown
     Friend WithEvents _numericUpDownScaleMinFixed As NumericUpDown
@@ -122,13 +122,13 @@ Partial Public NotInheritable Class ImageViewerForm
         _components = New System.ComponentModel.Container()
         serialPort1 = New IO.Ports.SerialPort(_components)
 
-        comboBoxComPort = New ComboBox With {.Location = New Point(8, 20), .Size = New Size(184, 21), .DropDownStyle = ComboBoxStyle.DropDownList}
+        _comPortComboBox = New ComboBox With {.Location = New Point(8, 20), .Size = New Size(184, 21), .DropDownStyle = ComboBoxStyle.DropDownList}
         _buttonFindCom = New Button With {.Text = "Find", .Location = New Point(8, 48), .Size = New Size(58, 24)}
         _buttonComOpen = New Button With {.Text = "Open", .Location = New Point(71, 48), .Size = New Size(58, 24)}
         _buttonComClose = New Button With {.Text = "Close", .Location = New Point(134, 48), .Size = New Size(58, 24)}
         _comStatusLabel = New Label With {.Location = New Point(8, 78), .Size = New Size(184, 20), .BackColor = Color.FromArgb(255, 0, 0), .TextAlign = ContentAlignment.MiddleCenter}
         _comGroupBox = New GroupBox With {.Text = "COM", .Location = New Point(8, 8), .Size = New Size(200, 106)}
-        _comGroupBox.Controls.AddRange(New Control() {comboBoxComPort, _buttonFindCom, _buttonComOpen, _buttonComClose, _comStatusLabel})
+        _comGroupBox.Controls.AddRange(New Control() {_comPortComboBox, _buttonFindCom, _buttonComOpen, _buttonComClose, _comStatusLabel})
 
         btRequestRepeat = New Button With {.Text = "Start", .Location = New Point(8, 20), .Size = New Size(88, 24)}
         btComStop = New Button With {.Text = "Stop", .Location = New Point(104, 20), .Size = New Size(88, 24)}
@@ -168,12 +168,12 @@ Partial Public NotInheritable Class ImageViewerForm
         _groupBoxMirror = New GroupBox With {.Text = "Mirror", .Location = New Point(8, 456), .Size = New Size(200, 44)}
         _groupBoxMirror.Controls.AddRange(New Control() {radioButtonNormal, radioButtonMirror})
 
-        radioButtonResize1 = New RadioButton With {.Text = "Nearest", .Location = New Point(8, 18), .Size = New Size(88, 20), .Checked = True}
-        radioButtonResize2 = New RadioButton With {.Text = "Cubic", .Location = New Point(100, 18), .Size = New Size(88, 20)}
+        _nearestRadioButton = New RadioButton With {.Text = "Nearest", .Location = New Point(8, 18), .Size = New Size(88, 20), .Checked = True}
+        _cubicRadioButton = New RadioButton With {.Text = "Cubic", .Location = New Point(100, 18), .Size = New Size(88, 20)}
         _groupBoxInterpolation = New GroupBox With {.Text = "Resize", .Location = New Point(8, 506), .Size = New Size(200, 44)}
-        _groupBoxInterpolation.Controls.AddRange(New Control() {radioButtonResize1, radioButtonResize2})
+        _groupBoxInterpolation.Controls.AddRange(New Control() {_nearestRadioButton, _cubicRadioButton})
 
-        pictureBoxIpl1 = New OpenCvSharp.UserInterface.PictureBoxIpl With {.Location = New Point(8, 20), .Size = New Size(320, 320), .BackColor = Color.Black}
+        _originPictureBox = New OpenCvSharp.UserInterface.PictureBoxIpl With {.Location = New Point(8, 20), .Size = New Size(320, 320), .BackColor = Color.Black}
         _heatBarPictureBox = New OpenCvSharp.UserInterface.PictureBoxIpl With {.Location = New Point(336, 20), .Size = New Size(20, 320)}
         radioButtonAlldata = New RadioButton With {.Text = "All", .Location = New Point(8, 348), .Size = New Size(60, 20), .Checked = True}
         radioButtonArea = New RadioButton With {.Text = "Area", .Location = New Point(70, 348), .Size = New Size(66, 20)}
@@ -186,7 +186,7 @@ Partial Public NotInheritable Class ImageViewerForm
         _numericUpDownScaleMaxFixed = New NumericUpDown With {.Location = New Point(172, 394), .Size = New Size(56, 20), .Minimum = -39, .Maximum = 300, .Value = 40}
         _checkBoxSaveTemp = New CheckBox With {.Text = "Save temp", .Location = New Point(250, 396), .Size = New Size(100, 20)}
         _groupBoxThermalImage = New GroupBox With {.Text = "Thermal image", .Location = New Point(216, 8), .Size = New Size(366, 424)}
-        _groupBoxThermalImage.Controls.AddRange(New Control() {pictureBoxIpl1, _heatBarPictureBox, radioButtonAlldata, radioButtonArea, checkBoxShowValue, checkBoxGrid, _buttonCapture, _labelXy, _autoScaleCheckBox, _numericUpDownScaleMinFixed, _numericUpDownScaleMaxFixed, _checkBoxSaveTemp})
+        _groupBoxThermalImage.Controls.AddRange(New Control() {_originPictureBox, _heatBarPictureBox, radioButtonAlldata, radioButtonArea, checkBoxShowValue, checkBoxGrid, _buttonCapture, _labelXy, _autoScaleCheckBox, _numericUpDownScaleMinFixed, _numericUpDownScaleMaxFixed, _checkBoxSaveTemp})
 
         label2 = New Label With {.Text = "Low / High", .Location = New Point(8, 22), .Size = New Size(80, 20)}
         numericUpDownAlarmLowerlimit = New NumericUpDown With {.Location = New Point(90, 20), .Size = New Size(56, 20), .Minimum = -40, .Maximum = 300, .Value = 10}
@@ -212,9 +212,9 @@ Partial Public NotInheritable Class ImageViewerForm
         AddHandler buttonSchemeInc.Click, AddressOf OnFilterDownClick
         AddHandler radioButton8by8.CheckedChanged, AddressOf InitializeGrid
         AddHandler radioButton16by16.CheckedChanged, AddressOf InitializeGrid
-        AddHandler pictureBoxIpl1.MouseDown, AddressOf OnMouseDownSelect
-        AddHandler pictureBoxIpl1.MouseMove, AddressOf HandleMouseMove
-        AddHandler pictureBoxIpl1.MouseUp, AddressOf HandleMouseMove2
+        AddHandler _originPictureBox.MouseDown, AddressOf OnMouseDownSelect
+        AddHandler _originPictureBox.MouseMove, AddressOf HandleMouseMove
+        AddHandler _originPictureBox.MouseUp, AddressOf HandleMouseMove2
         AddHandler btRequestRepeat.Click, AddressOf HandleStartClick
         AddHandler btComStop.Click, AddressOf HandleRefreshTick
         AddHandler _buttonComClose.Click, AddressOf HandleComCloseClick

@@ -86,11 +86,11 @@ Partial Public NotInheritable Class ImageViewerForm
             ' throws, which leads to the message box.
             Dim portNames As String() = System.IO.Ports.SerialPort.GetPortNames()
             For Each portName In portNames
-                comboBoxComPort.Items.Add(portName)
+                _comPortComboBox.Items.Add(portName)
             Next
             portName = StringHolder.Text
             ' Items must be added before this, or the index is out of range.
-            comboBoxComPort.SelectedIndex = BinaryResourceReader.ReadInt32(168)
+            _comPortComboBox.SelectedIndex = BinaryResourceReader.ReadInt32(168)
         Catch ex As Exception
             MessageBox.Show(StringResourceReader.ReadString(297))
         End Try

@@ -7,8 +7,8 @@ Public Class AreaTests
     Private Shared ReadOnly Ramp As Short() = Enumerable.Range(0, 64).Select(Function(i) CShort(200 + i)).ToArray()
 
     Private Shared Sub Drag(form As ImageViewerForm, fromX As Integer, fromY As Integer, toX As Integer, toY As Integer)
-        Raise(form.pictureBoxIpl1, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, fromX, fromY, 0))
-        Raise(form.pictureBoxIpl1, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, toX, toY, 0))
+        Raise(form._originPictureBox, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, fromX, fromY, 0))
+        Raise(form._originPictureBox, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, toX, toY, 0))
     End Sub
 
     Private Shared Function AreaMaxMin(form As ImageViewerForm) As Integer()

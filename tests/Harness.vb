@@ -40,7 +40,7 @@ Friend Module Harness
         form.Show()
         Pump(Function() False, 100)
         If port IsNot Nothing Then
-            form.comboBoxComPort.SelectedItem = port
+            form._comPortComboBox.SelectedItem = port
             form._buttonComOpen.PerformClick()
         End If
         Return form

@@ -4,10 +4,10 @@ Public Class SensorTests
     <Fact>
     Public Sub FindOpenAndCloseThePort()
         Dim form As ImageViewerForm = OpenForm()
-        form.comboBoxComPort.Items.Clear()
+        form._comPortComboBox.Items.Clear()
         form._buttonFindCom.PerformClick()
-        Assert.Contains(SensorPort, form.comboBoxComPort.Items.Cast(Of String)())
-        form.comboBoxComPort.SelectedItem = SensorPort
+        Assert.Contains(SensorPort, form._comPortComboBox.Items.Cast(Of String)())
+        form._comPortComboBox.SelectedItem = SensorPort
         form._buttonComOpen.PerformClick()
         Assert.True(form.serialPort1.IsOpen)
         Assert.Equal(SensorPort, form._comStatusLabel.Text)
@@ -27,7 +27,7 @@ Public Class SensorTests
         Assert.Equal(Format(readings.Min() / 10, ""), form.lbPixelMin.Text)
         Assert.InRange(readings.Max(), 300, 380)
         Assert.InRange(readings.Min(), 215, 260)
-        Assert.NotNull(form.pictureBoxIpl1.Image)
+        Assert.NotNull(form._originPictureBox.Image)
         Dim first As String = form.lbPixelMax.Text & form.lbPixelMin.Text
         Assert.True(Pump(Function() form.lbPixelMax.Text & form.lbPixelMin.Text <> first))
         CloseAnswering(form, DialogResult.Yes)
@@ -77,7 +77,7 @@ Public Class SensorTests
             Deliver(form, feed, Reply(16, hotLast))
             Assert.Equal(hotLast, DirectCast(Field(form, "_readings"), Short()))
             Assert.Equal("40", form.lbPixelMax.Text)
-            Assert.NotEqual(Pixel(form.pictureBoxIpl1, 295, 318), Pixel(form.pictureBoxIpl1, 315, 318))
+            Assert.NotEqual(Pixel(form._originPictureBox, 295, 318), Pixel(form._originPictureBox, 315, 318))
             form.radioButton8by8.Checked = True
             Assert.Equal(40, Field(form, "_scale"))
             Deliver(form, feed, Reply(8, Readings(270)))
@@ -105,12 +105,12 @@ Public Class SensorTests
         Using feed As SerialPort = OpenFeed()
             Dim gradient As Short() = Enumerable.Range(0, 64).Select(Function(i) CShort(200 + i)).ToArray()
             Deliver(form, feed, Reply(8, gradient))
-            Dim bar As Color = Pixel(form._heatBarPictureBox, 10, 2), image As Color = Pixel(form.pictureBoxIpl1, 300, 300)
+            Dim bar As Color = Pixel(form._heatBarPictureBox, 10, 2), image As Color = Pixel(form._originPictureBox, 300, 300)
             form.buttonSchemeInc.PerformClick()
             Assert.Equal("Winter", form.labelColorSchemes.Text)
             Deliver(form, feed, Reply(8, gradient))
             Assert.NotEqual(bar, Pixel(form._heatBarPictureBox, 10, 2))
-            Assert.NotEqual(image, Pixel(form.pictureBoxIpl1, 300, 300))
+            Assert.NotEqual(image, Pixel(form._originPictureBox, 300, 300))
             form.buttonSchemeDec.PerformClick()
             Assert.Equal("Jet", form.labelColorSchemes.Text)
         End Using
@@ -124,11 +124,11 @@ Public Class SensorTests
             Dim hotLeft As Short() = Readings(200)
             hotLeft(0) = 400
             Deliver(form, feed, Reply(8, hotLeft))
-            Dim left As Color = Pixel(form.pictureBoxIpl1, 20, 20), right As Color = Pixel(form.pictureBoxIpl1, 300, 20)
+            Dim left As Color = Pixel(form._originPictureBox, 20, 20), right As Color = Pixel(form._originPictureBox, 300, 20)
             form.radioButtonMirror.Checked = True
             Deliver(form, feed, Reply(8, hotLeft))
-            Assert.Equal(left, Pixel(form.pictureBoxIpl1, 300, 20))
-            Assert.Equal(right, Pixel(form.pictureBoxIpl1, 20, 20))
+            Assert.Equal(left, Pixel(form._originPictureBox, 300, 20))
+            Assert.Equal(right, Pixel(form._originPictureBox, 20, 20))
             Assert.NotEqual(left, right)
         End Using
         CloseAnswering(form, DialogResult.Yes)

@@ -63,14 +63,14 @@ Partial Public NotInheritable Class ImageViewerForm
     End Sub
 
     Private Sub HandleFindComClick(sender As Object, e As EventArgs)
-        comboBoxComPort.Items.Clear()
-        comboBoxComPort.Items.AddRange(IO.Ports.SerialPort.GetPortNames())
-        If comboBoxComPort.Items.Count > 0 Then comboBoxComPort.SelectedIndex = 0
+        _comPortComboBox.Items.Clear()
+        _comPortComboBox.Items.AddRange(IO.Ports.SerialPort.GetPortNames())
+        If _comPortComboBox.Items.Count > 0 Then _comPortComboBox.SelectedIndex = 0
     End Sub
 
     Private Sub HandleComOpenClick(sender As Object, e As EventArgs)
         Try
-            serialPort1.PortName = comboBoxComPort.Text
+            serialPort1.PortName = _comPortComboBox.Text
             serialPort1.Open()
             _comStatusLabel.BackColor = Color.Lime
             _comStatusLabel.Text = serialPort1.PortName

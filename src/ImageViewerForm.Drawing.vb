@@ -56,12 +56,12 @@ Partial Public NotInheritable Class ImageViewerForm
             Cv2.Flip(_frame, _frame, CType(BinaryResourceReader.ReadInt32(852), FlipMode))
         End If
 
-        If radioButtonResize1.Checked Then
+        If _nearestRadioButton.Checked Then
             ' An empty Size makes Resize take the output size from the factors. Both branches
             ' enlarge by _scale and differ only in interpolation. Grid and label positions
             ' assume _scale pixels per cell.
             Cv2.Resize(_frame, _frame, New OpenCvSharp.Size(), _scale, _scale, CType(BinaryResourceReader.ReadInt32(856), InterpolationFlags))
-        ElseIf radioButtonResize2.Checked Then
+        ElseIf _cubicRadioButton.Checked Then
             Cv2.Resize(_frame, _frame, New OpenCvSharp.Size(), _scale, _scale, CType(BinaryResourceReader.ReadInt32(860), InterpolationFlags))
         End If
 
@@ -257,7 +257,7 @@ Partial Public NotInheritable Class ImageViewerForm
         End If
 
         ' The frame is handed to the picture box only after all drawing is done.
-        pictureBoxIpl1.ImageIpl = _frame
+        _originPictureBox.ImageIpl = _frame
         pixelIndex = CUShort(BinaryResourceReader.ReadInt32(1608))
     End Sub
 
