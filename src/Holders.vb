@@ -61,12 +61,6 @@ Friend NotInheritable Class ScaleConverter
     End Function
 End Class
 
-Friend NotInheritable Class DefaultHolder05
-    Friend Shared Function Execute(value As Object) As Byte
-        Return CByte(value)
-    End Function
-End Class
-
 Friend NotInheritable Class LabelLocator
     Friend Shared Function Invoke(form As ImageViewerForm) As Label
         Return form._labelXy

@@ -14,10 +14,6 @@ Partial Public NotInheritable Class ImageViewerForm
         Return Math.Min(Math.Max((value - low) * 255 / Math.Max(high - low, 1), 0), 255)
     End Function
 
-    Private Function ComputeLevelFraction(index As Integer, low As Single, high As Single) As Single
-        Return ComputeLevel(index, low, high)
-    End Function
-
     ''' <summary>
     ''' Sets the display range: with auto scale, the mean of the last frames' minima and maxima;
     ''' otherwise the fixed values in raw units.

@@ -12,7 +12,7 @@ Partial Public NotInheritable Class ImageViewerForm
 
         Dim index As Integer = BinaryResourceReader.ReadInt32(1612)
         Do
-            _areaRecords(index).Value.Item0 = DefaultHolder05.Execute(ComputeLevelFraction(index, BinaryResourceReader.ReadSingle(1616), BinaryResourceReader.ReadSingle(1620)))
+            _areaRecords(index).Value.Item0 = CByte(ComputeLevel(index, BinaryResourceReader.ReadSingle(1616), BinaryResourceReader.ReadSingle(1620)))
             index += BinaryResourceReader.ReadInt32(1624)
         Loop While index <= BinaryResourceReader.ReadInt32(1628)
 
