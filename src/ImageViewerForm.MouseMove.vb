@@ -13,8 +13,8 @@ Partial Public NotInheritable Class ImageViewerForm
         If MouseButtons = Windows.Forms.MouseButtons.Left Then
 
             If _isDragging Then
-                ' When the cursor is left of the anchor, the cursor sets the left edge in B and
-                ' the anchor sets the right edge in C, so the width stays positive whichever way
+                ' When the cursor is left of the anchor, the cursor sets the left edge in _selectionTopLeft and
+                ' the anchor sets the right edge in _selectionBottomRight, so the width stays positive whichever way
                 ' the user drags.
                 If e.Location.X < _anchorPoint.X Then
 
