@@ -63,7 +63,7 @@ Partial Public NotInheritable Class ImageViewerForm
                         ApplyIir()
                     End If
                     ' _frameMax holds the frame maximum and _frameMin the minimum. Both are
-                    ' taken after the history, encode and smoothing steps.
+                    ' taken after the history, FIR and IIR steps.
                     _frameMax = CSng(Linq.Enumerable.Max(_readings) / BinaryResourceReader.ReadDouble(296))
                     _frameMin = CSng(Linq.Enumerable.Min(_readings) / BinaryResourceReader.ReadDouble(304))
                     _hasFrame = BinaryResourceReader.ReadInt32(312) <> 0
